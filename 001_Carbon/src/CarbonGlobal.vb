@@ -1,0 +1,12 @@
+Option Strict On
+Option Explicit On 
+
+
+Imports CarbonNet
+
+Module CarbonGlobal
+    ''' <summary>
+    ''' Stays Nothing until first assigned; module field, so one copy app-wide.
+    ''' </summary>
+    Public CustomColors() As Integer
+End Module
