@@ -22,7 +22,7 @@ Public Class CInfo
     '''<summary>Returns the number of widgets currently loaded</summary>
     Public ReadOnly Property WidgetCount()
         Get
-            Return oOpenWidgetDict.Count
+            Return OpenWidgetDict.Count
         End Get
     End Property
 

@@ -70,4 +70,64 @@ Public Class CWidgetThread
         End Set
     End Property
 
+    ''' <summary>
+    ''' Makes the widget's window, its debug tab and its entry in OpenWidgetDict, starts its
+    ''' script and runs its message loop until it closes; then takes the entry and tab away again.
+    ''' </summary>
+    Public Sub Load()
+        Dim szName As String = _WidgetEntry.szWidgetName
+        _Thread = Thread.CurrentThread
+        Try
+            _Widget = New frmWidget(_WidgetEntry)
+
+            ' The tab is made on the main form's thread, through the console's Temp fields.
+            SyncLock DebugConsole
+                DebugConsole.TempItemText = szName
+                DebugConsole.TempScriptFilename = _Widget.ScriptFile
+                StartupForm.Invoke(New Func(Of Object)(AddressOf DebugConsole.AddTab))
+                ConsoleIndex = DebugConsole.TempAddTabResult
+            End SyncLock
+            _Widget.ConsoleIndex = ConsoleIndex
+
+            OpenWidgetDict.Add(szName, _Widget)
+
+            If _Widget.StartScript() Then
+                If _NewNode Then AddStartupNode(_Widget.ScriptFile)
+                WidgetLoaded = True
+                _Widget.UpdateWindowLevel()
+                Application.Run(_Widget)
+            End If
+        Catch ex As Exception
+            Dim Box As New Carbon.MessageBox(Carbon.DialogBase.MessageStyle.Ok, ex.Message, Language.alertsEvrevoError, ex.ToString)
+            Box.ShowShadow = ShowShadow()
+            Box.ShowDialog()
+        Finally
+            If OpenWidgetDict(szName) Is _Widget Then OpenWidgetDict.Remove(szName)
+            If ConsoleIndex > 0 Then RemoveTab()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Puts the widget on the list that the next start reopens, once.
+    ''' </summary>
+    Private Sub AddStartupNode(ByVal szFile As String)
+        SyncLock AppSettings
+            If AppSettings.SelectNode("evrevo/startup/widget[.='" & szFile & "']") Is Nothing Then
+                AppSettings.CreateNode("widget", "evrevo/startup", szFile)
+            End If
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Removes the widget's tab; the tabs after it move down one place.
+    ''' </summary>
+    Private Sub RemoveTab()
+        SyncLock DebugConsole
+            StartupForm.Invoke(New Action(Of Integer)(AddressOf DebugConsole.RemoveTab), ConsoleIndex)
+            For Each Widget As frmWidget In New ArrayList(OpenWidgetDict.Values)
+                If Widget.ConsoleIndex > ConsoleIndex Then Widget.ConsoleIndex -= 1
+            Next
+        End SyncLock
+    End Sub
+
 End Class
