@@ -108,6 +108,8 @@ Public Class HoverBalloon : Implements IDisposable
             TTS_ALWAYSTIP
         End If
         cp.Parent = parent
+        ' Mono's CreateHandle needs a caption (it throws on Nothing).
+        cp.Caption = ""
         m_tool.CreateHandle(cp)
         ' HWND_TOPMOST keeps the tip above other windows. The flags leave its position and
         ' size alone and keep it from taking focus, so only the z-order changes.

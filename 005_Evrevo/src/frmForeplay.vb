@@ -136,6 +136,8 @@ Public Class frmForeplay
 
         cp.Width = _Bounds.Width
         cp.Height = _Bounds.Height
+        ' Mono's CreateHandle needs a caption (it throws on Nothing).
+        cp.Caption = ""
 
         Me.CreateHandle(cp)
     End Sub
