@@ -102,10 +102,10 @@ Public Class CEvrevo
 
                 Else
                     ' Error out
-                    Dim bad As New Carbon.MessageBox(Carbon.DialogBase.MessageStyle.Critical, "Load Widget Error", _
+                    Dim bad As New Carbon.MessageBox(Carbon.DialogBase.MessageStyle.Critical, _
                     "Sorry, but the Widget you chose to load is not in a '*.widget' directory!" & vbCrLf & _
                     "Widget directories must be labeled with a '.widget' extension!" & vbCrLf & vbCrLf & _
-                    "Example : KapWeather.widget", String.Empty)
+                    "Example : KapWeather.widget", "Load Widget Error", String.Empty)
                     ' The error dialog's shadow follows the app-wide ShowShadow setting.
                     bad.ShowShadow = ShowShadow()
                     bad.ShowDialog()
@@ -204,9 +204,9 @@ Public Class CEvrevo
             value = 255
         End If
 
-        CurWidget.Transparency = value
-        ' The new transparency shows only after UpdateWidget runs.
-        CurWidget.UpdateWidget()
+        CurWidget.WidgetTransLevel = value
+        ' The new transparency shows only after UpdateLayers runs.
+        CurWidget.UpdateLayers()
         CurWidget = Nothing
 
     End Sub

@@ -115,9 +115,10 @@ Public Module modMain
     ''' Reopens the widgets of the startup list, the .kap files that CWidgetThread added there.
     ''' </summary>
     Private Sub OpenStartupWidgets()
+        Dim Evrevo As New CEvrevo
         Dim Node As Xml.XmlNode
         For Each Node In AppSettings.GetNodeList("evrevo/startup/widget")
-            StartupForm.OpenWidget(Node.InnerText, False)
+            Evrevo.OpenWidget(Node.InnerText)
         Next
     End Sub
 
