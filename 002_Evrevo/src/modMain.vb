@@ -31,9 +31,17 @@ Public Module modMain
     Private Declare Function UnregisterHotKey Lib "user32" (ByVal hwnd As Integer, ByVal id As Integer) As Integer
 
     Public Sub Main()
-
         AppDataPath = Path.GetDirectoryName(Application.ExecutablePath)
-        LoadSettings(AppDataPath & "\settings.xml")
+        Start(AppDataPath & "\settings.xml")
+        Application.Run()
+    End Sub
+
+    ''' <summary>
+    ''' Everything the program does before its message loop runs.
+    ''' </summary>
+    Public Sub Start(ByVal szSettingsFile As String)
+
+        LoadSettings(szSettingsFile)
 
         StartupForm = New frmMain
         StartupForm.LoadLanguage()
@@ -48,7 +56,6 @@ Public Module modMain
         StartupForm.Visible = Not Settings.ShowTrayIcon
 
         OpenStartupWidgets()
-        Application.Run()
 
     End Sub
 
