@@ -18,7 +18,7 @@ Public Class frmKapConf
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        bShowConfig = True
+        Settings.ShowConfig = True
         Me.Close()
     End Sub
 
@@ -38,13 +38,14 @@ Public Class frmKapConf
         Dim oReg As RegistryKey
         Dim oKey As RegistryKey
 
-        ' This compares against the old bStartOnStartup, so the registry is touched only when the
-        ' choice changed. It must run before bStartOnStartup is updated below.
-        If bStartOnStartup <> chkWinStartup.Checked Then
+        ' This compares against the old Settings.StartOnStartup, so the registry is touched only when
+        ' the choice changed. It must run before Settings.StartOnStartup is updated below.
+        If Settings.StartOnStartup <> chkWinStartup.Checked Then
 
             oReg = Microsoft.Win32.Registry.LocalMachine
-            ' Passing True opens the Run key writable, which SetValue and DeleteValue need.
-            oKey = oReg.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+            ' CreateSubKey opens the Run key writable, which SetValue and DeleteValue need, and makes
+            ' it where it is missing (Mono's registry starts without it).
+            oKey = oReg.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
 
             If chkWinStartup.Checked = False Then
 
@@ -64,30 +65,30 @@ Public Class frmKapConf
 
         If chkWinStartup.Checked = False Then
             oSettings.SetNodeValue("evrevo/global/winstartup", "0")
-            bStartOnStartup = False
+            Settings.StartOnStartup = False
         Else
             oSettings.SetNodeValue("evrevo/global/winstartup", "1")
-            bStartOnStartup = True
+            Settings.StartOnStartup = True
         End If
 
         If chkVirtualDesks.Checked = False Then
             oSettings.SetNodeValue("evrevo/global/onalldesks", "0")
-            bShowAllDesktops = False
+            Settings.ShowOnAllDesktops = False
         Else
             oSettings.SetNodeValue("evrevo/global/onalldesks", "1")
-            bShowAllDesktops = True
+            Settings.ShowOnAllDesktops = True
         End If
 
         If chkSnap.Checked = False Then
             oSettings.SetNodeValue("evrevo/global/widgets/snaptoscreen", "0")
-            bSnapToScreen = False
+            Settings.SnapToScreenEdges = False
         Else
             oSettings.SetNodeValue("evrevo/global/widgets/snaptoscreen", "1")
-            bSnapToScreen = True
+            Settings.SnapToScreenEdges = True
         End If
 
         oSettings.SetNodeValue("evrevo/global/widgets/snapdistance", txtSnap.Text)
-        mSnapToScreenPixels = txtSnap.Text
+        Settings.SnapToScreenDistance = txtSnap.Text
 
         ' Settings are written out before the running globals are updated below.
         oSettings.SaveSettings()
@@ -99,7 +100,7 @@ Public Class frmKapConf
         mbPosition = cmbAlertPosition.SelectedIndex
         mbEffect = cmbAlertEffect.SelectedIndex
 
-        bShowConfig = True
+        Settings.ShowConfig = True
 
         Me.Close()
 

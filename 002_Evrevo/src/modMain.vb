@@ -25,6 +25,18 @@ Public Module modMain
     Public AppDataPath As String
     Public ConfigSavedPoint As Point
 
+    ''' <summary>
+    ''' frmKapConf's options, from evrevo/global/aboutboxen/* and alerts/*. The alert position and
+    ''' effect are list indexes, 0 to 2 (-1 for none).
+    ''' </summary>
+    Public AboutFontColor As String
+    Public AboutFontSize As Integer
+    Public AboutTitleSize As Integer
+    Public mbPosition As Integer
+    Public mbEffect As Integer
+    Public mbInterval As Integer
+    Public mbIncrement As Integer
+
 #End Region
 
     Private Declare Function RegisterHotKey Lib "user32" (ByVal hwnd As Integer, ByVal id As Integer, ByVal fsModifiers As Integer, ByVal vk As Integer) As Integer
@@ -87,6 +99,14 @@ Public Module modMain
             .TrayMenuKey = AppSettings.GetSettingNode("evrevo/global/hotkeys/traymenu/key")
             .TrayMenuMod = CInt(AppSettings.GetSettingNode("evrevo/global/hotkeys/traymenu/mod"))
         End With
+
+        AboutFontColor = AppSettings.GetSettingNode("evrevo/global/aboutboxen/fontcolor")
+        AboutFontSize = CInt(AppSettings.GetSettingNode("evrevo/global/aboutboxen/aboutsize"))
+        AboutTitleSize = CInt(AppSettings.GetSettingNode("evrevo/global/aboutboxen/titlesize"))
+        mbPosition = CInt(AppSettings.GetSettingNode("evrevo/global/alerts/position"))
+        mbEffect = CInt(AppSettings.GetSettingNode("evrevo/global/alerts/effect"))
+        mbInterval = CInt(AppSettings.GetSettingNode("evrevo/global/alerts/interval"))
+        mbIncrement = CInt(AppSettings.GetSettingNode("evrevo/global/alerts/increment"))
 
         Language.LanguageName = AppSettings.GetSettingNode("evrevo/global/language")
 
