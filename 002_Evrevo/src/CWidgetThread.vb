@@ -17,6 +17,11 @@ Public Class CWidgetThread
     Public WidgetLoaded As Boolean
 
     ''' <summary>
+    ''' One widget thread at a time uses the console's Temp fields and moves the tab indexes.
+    ''' </summary>
+    Private Shared ConsoleLock As New Object
+
+    ''' <summary>
     ''' Starts at -1 rather than 0.
     ''' </summary>
     Public ConsoleIndex As Integer = -1
@@ -81,7 +86,7 @@ Public Class CWidgetThread
             _Widget = New frmWidget(_WidgetEntry)
 
             ' The tab is made on the main form's thread, through the console's Temp fields.
-            SyncLock DebugConsole
+            SyncLock ConsoleLock
                 DebugConsole.TempItemText = szName
                 DebugConsole.TempScriptFilename = _Widget.ScriptFile
                 StartupForm.Invoke(New Func(Of Object)(AddressOf DebugConsole.AddTab))
@@ -122,7 +127,7 @@ Public Class CWidgetThread
     ''' Removes the widget's tab; the tabs after it move down one place.
     ''' </summary>
     Private Sub RemoveTab()
-        SyncLock DebugConsole
+        SyncLock ConsoleLock
             StartupForm.Invoke(New Action(Of Integer)(AddressOf DebugConsole.RemoveTab), ConsoleIndex)
             For Each Widget As frmWidget In New ArrayList(OpenWidgetDict.Values)
                 If Widget.ConsoleIndex > ConsoleIndex Then Widget.ConsoleIndex -= 1
