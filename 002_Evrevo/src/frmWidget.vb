@@ -87,7 +87,7 @@ Public Class frmWidget
         Me.Text = WidgetName
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.Manual
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.AllowDrop = True
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.OptimizedDoubleBuffer, True)
         Me.ClientSize = New Size(100, 100)

@@ -60,6 +60,7 @@ Public Module modMain
 
         DebugConsole = New Carbon.DebugConsole
         DebugConsole.MainForm = StartupForm
+        DebugConsole.CreateControl()
 
         RegisterHotkeys()
 
