@@ -29,6 +29,7 @@ Public Class DialogBase
         OkCancel = 1
         YesNo = 2
         YesNoCancel = 3
+        Critical = Ok ' an error notice: MessageBox has no icons, so it gets the OK button alone
     End Enum
     Public Enum MessageResult As Integer
         Ok = 0
