@@ -49,22 +49,26 @@ Public Class CarbonTests
             New Object() {DialogBase.MessageStyle.OkCancel, "cmdOK cmdCancel", DialogResult.Cancel},
             New Object() {DialogBase.MessageStyle.YesNo, "cmdYes cmdNo", DialogResult.No},
             New Object() {DialogBase.MessageStyle.YesNoCancel, "cmdYes cmdNo cmdCancel", DialogResult.Yes}}
+        Dim names() As String = {"cmdYes", "cmdNo", "cmdOK", "cmdCancel"}
         For Each c As Object() In cases
             Using box As New Carbon.MessageBox(CType(c(0), DialogBase.MessageStyle), "Line one" & vbCrLf & "Line two", "Title", "Details")
                 box.Show()
                 Application.DoEvents()
-                Dim shown As String = String.Join(" ", From n In {"cmdYes", "cmdNo", "cmdOK", "cmdCancel"} Where box.Controls(n).Visible)
-                Assert.Equal(String.Join(" ", From n In {"cmdYes", "cmdNo", "cmdOK", "cmdCancel"} Where CStr(c(1)).Contains(n)), shown)
-
-                ' More shows the details and grows the dialog; the last button stays at the right edge.
+                ' The style's buttons, side by side from the right edge, before and after More
+                ' shows the details and grows the dialog.
                 Dim height As Integer = box.Height
-                CType(box.Controls("cmdMore"), Button).PerformClick()
+                For Each more As Boolean In {False, True}
+                    If more Then CType(box.Controls("cmdMore"), Button).PerformClick()
+                    Dim row As List(Of Control) = (From n In names Where box.Controls(n).Visible Select box.Controls(n)).ToList()
+                    Assert.Equal(String.Join(" ", From n In names Where CStr(c(1)).Contains(n)), String.Join(" ", From b In row Select b.Name))
+                    For i As Integer = 0 To row.Count - 1
+                        Assert.Equal(box.ClientSize.Width - 10 - (row.Count - 1 - i) * 69, row(i).Right)
+                    Next
+                Next
                 Assert.True(box.Controls("txtMore").Visible)
                 Assert.True(box.Height > height)
-                Dim last As String = CStr(c(1)).Split(" "c).Last()
-                Assert.Equal(box.ClientSize.Width - 10, box.Controls(last).Right)
 
-                CType(box.Controls(If(CType(c(2), DialogResult) = DialogResult.Yes, "cmdYes", last)), Button).PerformClick()
+                CType(box.Controls(If(CType(c(2), DialogResult) = DialogResult.Yes, "cmdYes", CStr(c(1)).Split(" "c).Last())), Button).PerformClick()
                 Assert.Equal(CType(c(2), DialogResult), box.DialogResult)
             End Using
         Next

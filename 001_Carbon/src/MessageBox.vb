@@ -204,7 +204,6 @@ Public Class MessageBox
         ' buttons, Cancel lands at (350,257), No at (281,257) and Yes at (212,257).
         cmdCancel.Location = New System.Drawing.Point(Me.ClientSize.Width - cmdCancel.Width - 10, Me.ClientSize.Height - 5 - cmdCancel.Height)
         cmdNo.Location = New System.Drawing.Point(cmdCancel.Left - cmdCancel.Width - 5, Me.ClientSize.Height - 5 - cmdNo.Height)
-        If _MessageStyle = MessageStyle.YesNo Then cmdNo.Location = cmdCancel.Location ' as the constructor places it
 
         If _MessageStyle = MessageStyle.Ok Then
             cmdOK.Location = cmdCancel.Location
@@ -213,6 +212,8 @@ Public Class MessageBox
         End If
 
         cmdYes.Location = New System.Drawing.Point(cmdOK.Left - cmdOK.Width - 5, Me.ClientSize.Height - 5 - cmdYes.Height)
+        ' YesNo sits one slot further right, as the constructor places it.
+        If _MessageStyle = MessageStyle.YesNo Then cmdYes.Location = cmdNo.Location : cmdNo.Location = cmdCancel.Location
 
         'obtain the height required for dialog  '
         'GDI+ string measurement                '
