@@ -60,7 +60,8 @@ Public Module modMain
 
         DebugConsole = New Carbon.DebugConsole
         DebugConsole.MainForm = StartupForm
-        DebugConsole.CreateControl()
+        DebugConsole.Show()
+        DebugConsole.Hide()
 
         RegisterHotkeys()
 
