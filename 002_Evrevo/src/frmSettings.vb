@@ -767,6 +767,7 @@ Partial Public Class frmSettings
         pg.ToolbarVisible = False
 
         pg.Name = NodeName
+        pb.Name = NodeName
         pg.Top = _LastControlY
         pg.Left = 120
         pg.Width = 190
@@ -1115,9 +1116,9 @@ Partial Public Class frmSettings
                 Dim booChecked As Boolean = chkControl.Checked
 
                 If Control.Setting.Attribute.Length <= 0 Then
-                    _Settings.SetNodeValue(NodePath.ToString, CStr(CInt(Control.Setting.Value)))
+                    _Settings.SetNodeValue(NodePath.ToString, Control.Setting.Value)
                 Else
-                    _Settings.SetAttributeValue(NodePath.ToString, Control.Setting.Attribute, CStr(CInt(Control.Setting.Value)))
+                    _Settings.SetAttributeValue(NodePath.ToString, Control.Setting.Attribute, Control.Setting.Value)
                 End If
 
             Case "text", "password", "textarea", "mltext", "file", "directory"
