@@ -193,7 +193,6 @@ Public Class frmWidget
     ''' frmSettings calls this after it has written the config.
     ''' </summary>
     Public Sub ScriptSettingsChange()
-        _Config = New CSettings(ConfigFile)
         _Engine.Run("OnSettingsChange")
     End Sub
 
@@ -204,6 +203,22 @@ Public Class frmWidget
     Public Sub UpdateLayers()
         Opacity = WidgetTransLevel / 255
         Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' CEvrevo's names for WidgetTransLevel and UpdateLayers.
+    ''' </summary>
+    Public Property Transparency() As Integer
+        Get
+            Return WidgetTransLevel
+        End Get
+        Set(ByVal Value As Integer)
+            WidgetTransLevel = Value
+        End Set
+    End Property
+
+    Public Sub UpdateWidget()
+        UpdateLayers()
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
@@ -408,7 +423,7 @@ Public Class frmWidget
     Public Sub ItemSettings_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' frmSettings enables the widget again when it closes.
         Me.Enabled = False
-        Dim Dialog As New frmSettings(New CSettings(ConfigFile), Me)
+        Dim Dialog As New frmSettings(_Config, Me)
         Dialog.Show()
     End Sub
 
