@@ -46,7 +46,6 @@ Partial Public Class frmInput
         '
         'cmdOk
         '
-        Me.cmdOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.cmdOk.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdOk.Location = New System.Drawing.Point(208, 96)
         Me.cmdOk.Name = "cmdOk"

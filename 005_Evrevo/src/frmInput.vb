@@ -62,8 +62,8 @@ Partial Public Class frmInput
     Private _AllowClose As Boolean = True
 
     ''' <summary>
-    ''' cmdOk has DialogResult OK, so the form closes after this handler unless _AllowClose is
-    ''' cleared. A failed check clears it.
+    ''' The form closes only when the check passes. cmdOk carries no DialogResult: Mono raises a
+    ''' modal form's closing events as soon as its DialogResult is set, before this handler runs.
     ''' </summary>
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
         Dim DoClose As Windows.Forms.DialogResult = Windows.Forms.DialogResult.None
@@ -130,7 +130,6 @@ Partial Public Class frmInput
             Else
                 _ReturnValue = String.Empty
             End If
-            _AllowClose = False
         End If
     End Sub
 
