@@ -1163,7 +1163,7 @@ Public Class KapControl
     End Sub
 
     ' Legacy Code  (gfx-buffer)
-    Protected Sub BufferImages(ByVal images() As String)
+    Protected Sub BufferImages(ByVal ParamArray images() As String)
 
         Dim i As String
 
