@@ -31,6 +31,11 @@ Public Class frmWidget
 
     Public Delegate Sub EvalHandler(ByVal Code As String, ByVal Exec As Boolean)
 
+    ''' <summary>
+    ''' Sent by EvrevoControls' KControlManager when it has painted its controls bitmap.
+    ''' </summary>
+    Private Const KM_UPDATEWIDGET As Integer = &H2B4F
+
 #End Region
 
 #Region "Vars"
@@ -65,6 +70,14 @@ Public Class frmWidget
     Private _Console As New CWidgetConsole
     Private _Timers As New Hashtable
     Private _ToolTip As HoverBalloon
+
+    ''' <summary>
+    ''' EvrevoControls' CControls form over this widget and its KControlManager, which paints
+    ''' into _ControlsBitmap.
+    ''' </summary>
+    Private _Controls As Form
+    Private _KControls As Object
+    Private _ControlsBitmap As Bitmap
 
     Private _Evaluating As Boolean
     Private _Dragging As Boolean
@@ -134,6 +147,7 @@ Public Class frmWidget
             Return False
         End If
 
+        LoadControls()
         _Engine = CreateEngine(Language)
         If Not _Engine.AddCode(File.ReadAllText(ScriptFile)) Then Return False
         _Engine.Start()
@@ -156,8 +170,27 @@ Public Class frmWidget
         Engine.AddObject("NotifyType", New CNotifyType)
         Engine.AddObject("MouseButton", New CMouseButton)
         Engine.AddObject("Evrevo", New CEvrevo)
+        Engine.AddObject("Controls", _Controls)
+        Engine.AddObject("KControls", _KControls)
         Return Engine
     End Function
+
+    ''' <summary>
+    ''' EvrevoControls is built on the program, so the program reaches it by name at run time.
+    ''' </summary>
+    Private Sub LoadControls()
+        Dim Library As Reflection.Assembly = Reflection.Assembly.Load("EvrevoControls")
+        _Controls = Activator.CreateInstance(Library.GetType("Evrevo_Controls.CControls"), New Object() {Me})
+        _ControlsBitmap = New Bitmap(_Bitmap.Width, _Bitmap.Height)
+        _KControls = Activator.CreateInstance(Library.GetType("Evrevo_Controls.KapControls.KControlManager"), New Object() {Me, _ControlsBitmap})
+    End Sub
+
+    ''' <summary>
+    ''' CControls' events: runs the script procedure that szProc names, e.g. txtName_OnClick.
+    ''' </summary>
+    Public Sub ControlsMessage(ByVal szProc As String, ByVal Params As Object())
+        _Engine.Run(szProc, Params)
+    End Sub
 
     Private Sub Engine_Error(ByVal [error] As Microsoft.Vsa.IVsaError)
         Dim More As String = String.Format("Line {0}, column {1}: {2}", [error].Line, [error].StartColumn, [error].LineText)
@@ -208,6 +241,18 @@ Public Class frmWidget
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         e.Graphics.DrawImageUnscaled(_Bitmap, 0, 0)
+        If _ControlsBitmap IsNot Nothing Then e.Graphics.DrawImageUnscaled(_ControlsBitmap, 0, 0)
+    End Sub
+
+    ''' <summary>
+    ''' KM_UPDATEWIDGET: the KapControls have painted; OnPaint draws them over the widget's picture.
+    ''' </summary>
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = KM_UPDATEWIDGET Then
+            Invalidate()
+            Return
+        End If
+        MyBase.WndProc(m)
     End Sub
 
     ''' <summary>
@@ -229,6 +274,11 @@ Public Class frmWidget
         End Using
         _Graphics.ReInit(_Bitmap)
         Old.Dispose()
+        If _KControls IsNot Nothing Then
+            _ControlsBitmap = New Bitmap(_Bitmap.Width, _Bitmap.Height)
+            _KControls.ReInit(_ControlsBitmap)
+            _KControls.PaintControls()
+        End If
     End Sub
 
 #End Region
@@ -250,6 +300,14 @@ Public Class frmWidget
             Case LEVEL_HIDE
                 Hide()
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' The CControls form stays on the widget as it moves.
+    ''' </summary>
+    Protected Overrides Sub OnLocationChanged(ByVal e As EventArgs)
+        If _Controls IsNot Nothing Then _Controls.Location = Location
+        MyBase.OnLocationChanged(e)
     End Sub
 
     Public Sub Sleep(ByVal Interval As Integer)
