@@ -188,7 +188,7 @@ Public Class Button
 
             _GBrush = New Drawing.SolidBrush(Drawing.Color.FromArgb(Me.TextColor.Alpha, Me.TextColor.Red, Me.TextColor.Green, Me.TextColor.Blue))
 
-            _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)))
+            _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)), System.Drawing.StringFormat.GenericTypographic)
             _GBrush.Dispose()
 
             If _images.Contains("Text") Then

@@ -237,9 +237,9 @@ Public Class Label
             Dim TextSize As Drawing.SizeF
             Dim FirstLoad As Boolean
 
-            ' The previous text bitmap is reused when present. A new one is sized to the control
-            ' when created and cleared to transparent only then.
-            _KImage = CType(_images.Item("Text"), Drawing.Bitmap)
+            ' A new text bitmap, sized to the control and cleared, on each redraw, as in Button: a
+            ' kept one stayed at the size of the first paint (1 by 1 in CreateControl) and kept the
+            ' old text under the new.
             If _KImage Is Nothing Then
                 _KImage = New System.Drawing.Bitmap(Me.Width, Me.Height)
                 FirstLoad = True
@@ -294,7 +294,7 @@ Public Class Label
             ' disposed right after drawing.
             _GBrush = New Drawing.SolidBrush(Drawing.Color.FromArgb(Me.TextColor.Alpha, Me.TextColor.Red, Me.TextColor.Green, Me.TextColor.Blue))
 
-            _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)))
+            _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)), System.Drawing.StringFormat.GenericTypographic)
             _GBrush.Dispose()
 
             ' A stored bitmap other than the one just drawn is disposed before the entry is
