@@ -1,0 +1,69 @@
+Imports System.Reflection
+Imports Evrevo
+
+''' <summary>
+''' EvrevoControls from a widget's script: the shipped Controls widget, with a CControls text box (txtName) and
+''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22).
+''' </summary>
+Public Class ControlsTests
+    Implements IDisposable
+
+    Private ReadOnly _Widget As frmWidget = OpenTestWidget("Controls")
+
+    ''' <summary>
+    ''' Closes the widget and waits until its thread has taken its debug tab away, the last thing it does.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim Tabs As Integer = DebugConsole.Tabs.Count
+        _Widget.Invoke(New Action(AddressOf _Widget.Close))
+        WaitFor(Function() DebugConsole.Tabs.Count < Tabs)
+    End Sub
+
+    ''' <summary>
+    ''' A left click at x,y as the control's window gets it: button down and up through its WndProc.
+    ''' </summary>
+    Private Sub Click(ByVal Target As Control, ByVal x As Integer, ByVal y As Integer)
+        Dim WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        _Widget.Invoke(Sub()
+                           For Each Msg As Integer In {&H201, &H202}
+                               WndProc.Invoke(Target, New Object() {Message.Create(Target.Handle, Msg, New IntPtr(1), New IntPtr(y << 16 Or x))})
+                           Next
+                       End Sub)
+    End Sub
+
+    Private ReadOnly Property NameBox() As Control
+        Get
+            Return _Widget.OwnedForms(0).Controls("txtName")
+        End Get
+    End Property
+
+    <Fact>
+    Public Sub ClickOnCControlsTextBoxRunsScriptOnClick()
+        Assert.Equal("Your name", NameBox.Text)
+        Click(NameBox, 5, 5)
+        Assert.Equal("", NameBox.Text)
+    End Sub
+
+    <Fact>
+    Public Sub KapControlsLabelIsPaintedIntoWidget()
+        Dim Shot As New Bitmap(_Widget.Width, _Widget.Height)
+        _Widget.Invoke(Sub() _Widget.DrawToBitmap(Shot, New Rectangle(0, 0, Shot.Width, Shot.Height)))
+        Dim White As Integer = 0
+        For x As Integer = 8 To 60
+            For y As Integer = 52 To 70
+                If Shot.GetPixel(x, y).GetBrightness > 0.8 Then White += 1
+            Next
+        Next
+        Assert.True(White > 20, White & " white pixels of the label's text")
+    End Sub
+
+    <Fact>
+    Public Sub KapControlsButtonClickReachesScript()
+        _Widget.Invoke(Sub() NameBox.Text = "Ada")
+        Click(_Widget, 10, 60)
+        Assert.Equal("Ada", NameBox.Text)
+        Click(_Widget, 160, 60)
+        Assert.Equal("", NameBox.Text)
+    End Sub
+
+End Class
