@@ -32,6 +32,38 @@ Public Module ProgramStart
     End Function
 
     ''' <summary>
+    ''' Runs the action and closes the first dialog of type T that shows, on whatever thread, and
+    ''' gives that dialog.
+    ''' </summary>
+    Public Function RunAndCloseDialog(Of T As Form)(ByVal Action As Action) As T
+        Dim Found As T = Nothing
+        Dim Closer As New Timer
+        Closer.Interval = 100
+        AddHandler Closer.Tick, Sub()
+                                    Found = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                    If Found Is Nothing Then Return
+                                    Closer.Stop()
+                                    Found.BeginInvoke(New MethodInvoker(AddressOf Found.Close))
+                                End Sub
+        Closer.Start()
+        Action()
+        WaitFor(Function() Found IsNot Nothing)
+        Closer.Dispose()
+        Return Found
+    End Function
+
+    ''' <summary>
+    ''' Writes a widget into the test folder.
+    ''' </summary>
+    Public Sub WriteTestWidget(ByVal Name As String, ByVal Script As String)
+        StartProgram()
+        Dim Dir As String = Path.Combine(TestFolder, "widgets", Name & ".widget")
+        Directory.CreateDirectory(Dir)
+        File.WriteAllText(Path.Combine(Dir, Name & ".kap"), Script)
+        File.WriteAllText(Path.Combine(Dir, Name & ".config"), "<widgetroot><kapinfo><name>" & Name & "</name><language>vb.net</language></kapinfo></widgetroot>")
+    End Sub
+
+    ''' <summary>
     ''' Opens a widget of the test folder through CEvrevo and waits for its window.
     ''' </summary>
     Public Function OpenTestWidget(ByVal Name As String) As frmWidget

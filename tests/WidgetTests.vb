@@ -31,4 +31,38 @@ Public Class WidgetTests
         Assert.NotNull(AppSettings.SelectNode("evrevo/startup/widget[.='" & Widget.ScriptFile & "']"))
     End Sub
 
+    <Fact>
+    Public Sub FileOutsideWidgetFolderIsRefused()
+        StartProgram()
+        Directory.CreateDirectory(Path.Combine(TestFolder, "widgets", "Loose"))
+        Dim Bad As String = Path.Combine(TestFolder, "widgets", "Loose", "Loose.kap")
+        File.WriteAllText(Bad, "")
+        Dim Evrevo As New CEvrevo
+        Dim Box As Carbon.MessageBox = RunAndCloseDialog(Of Carbon.MessageBox)(Sub() Evrevo.OpenWidget(Bad))
+        Assert.Equal("Load Widget Error", Box.Text)
+        Assert.Null(OpenWidgetDict("Loose"))
+    End Sub
+
+    <Fact>
+    Public Sub TimerRunsItsProcedure()
+        WriteTestWidget("Ticker", "Module WidgetScript" & vbCrLf & _
+            "Sub OnLoad()" & vbCrLf & "Widget.AddTimer(""Tick"", 50, True)" & vbCrLf & "End Sub" & vbCrLf & _
+            "Sub Tick()" & vbCrLf & "Widget.StopTimer(""Tick"")" & vbCrLf & "Widget.Left = 7" & vbCrLf & "End Sub" & vbCrLf & _
+            "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("Ticker")
+        Assert.True(WaitFor(Function() Widget.Left = 7, 10))
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
+        Assert.True(WaitFor(Function() OpenWidgetDict("Ticker") Is Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub ScriptErrorAlertsInsteadOfWindow()
+        WriteTestWidget("Broken", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & "Dim x As = 1" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+        Dim Evrevo As New CEvrevo
+        Dim Alert As CAlert = RunAndCloseDialog(Of CAlert)(Sub() Evrevo.OpenWidget(Path.Combine(TestFolder, "widgets", "Broken.widget", "Broken.kap")))
+        Assert.Equal(Language.alertsWidgetError, Alert.Text)
+        Assert.True(WaitFor(Function() OpenWidgetDict("Broken") Is Nothing))
+        Assert.Null(AppSettings.SelectNode("evrevo/startup/widget[contains(.,'Broken')]"))
+    End Sub
+
 End Class
