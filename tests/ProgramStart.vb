@@ -16,6 +16,8 @@ Public Module ProgramStart
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "settings.xml"), Path.Combine(TestFolder, "settings.xml"))
         AppDataPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
         modMain.Start(Path.Combine(TestFolder, "settings.xml"))
+        ' A tray icon left for the finalizer crashes Mono's X11 driver at exit.
+        StartupForm.trayIcon.Visible = False
         AppSettings.SetNodeValue("evrevo/global/widgetdir", Path.Combine(TestFolder, "widgets"))
     End Sub
 
@@ -64,10 +66,12 @@ Public Module ProgramStart
     End Sub
 
     ''' <summary>
-    ''' Opens a widget of the test folder through CEvrevo and waits for its window.
+    ''' Opens a widget of the test folder through CEvrevo and waits for its window; one that is
+    ''' open already is given as it is.
     ''' </summary>
     Public Function OpenTestWidget(ByVal Name As String) As frmWidget
         StartProgram()
+        If OpenWidgetDict(Name) IsNot Nothing Then Return OpenWidgetDict(Name)
         Dim Evrevo As New CEvrevo
         Evrevo.OpenWidget(Path.Combine(TestFolder, "widgets", Name & ".widget", Name & ".kap"))
         WaitFor(Function() OpenWidgetDict(Name) IsNot Nothing AndAlso CType(OpenWidgetDict(Name), frmWidget).Visible)

@@ -7,7 +7,7 @@ Imports System.Reflection
 Public Module TestMain
 
     <STAThread>
-    Public Function Main(ByVal args As String()) As Integer
+    Public Sub Main(ByVal args As String())
         Dim passed As Integer = 0, failed As Integer = 0
         For Each t As Type In GetType(TestMain).Assembly.GetTypes()
             If Not t.IsClass OrElse t.IsAbstract Then Continue For
@@ -32,7 +32,8 @@ Public Module TestMain
             Next
         Next
         Console.WriteLine(passed & " passed, " & failed & " failed")
-        Return If(failed = 0, 0, 1)
-    End Function
+        ' Exit, not Return: the widgets' threads would keep the process alive.
+        Environment.Exit(If(failed = 0, 0, 1))
+    End Sub
 
 End Module

@@ -1,33 +1,21 @@
 Imports System.Reflection
+Imports Evrevo
 
 ''' <summary>
 ''' Windows DLL calls under Mono, through the stand-in stubs/win32 mapped in Evrevo.exe.config.
+''' SendMessage is tested by MainFormTests (frmForeplay's click reaches the main form).
 ''' </summary>
 Public Class Win32Tests
 
-    Private Class MainWindow
-        Inherits Form
-        Public HotkeyId As Integer
-        Protected Overrides Sub WndProc(ByRef m As Message)
-            If m.Msg = &H312 Then HotkeyId = m.WParam.ToInt32
-            MyBase.WndProc(m)
-        End Sub
-    End Class
-
     <Fact>
-    Public Sub ForeplayClickSendsHotkeyToMainWindow()
-        Using main As New MainWindow
-            Dim fp As New Evrevo.frmForeplay
-            fp.ForeplayBgColor = "True"
-            fp.ForeplayColor = "#000000"
-            fp.ForeplayOpacity = 30
-            fp.MainHwnd = main.Handle.ToInt32
-            fp.Show()
-            Dim wndProc As MethodInfo = GetType(Evrevo.frmForeplay).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
-            wndProc.Invoke(fp, New Object() {Message.Create(fp.Handle, &H202, IntPtr.Zero, IntPtr.Zero)})
-            fp.Hide()
-            Assert.Equal(&H1869E, main.HotkeyId)
-        End Using
+    Public Sub ClickThroughStyleReadsBack()
+        Dim Widget As frmWidget = OpenTestWidget("Example")
+        Dim GetWindowLong As MethodInfo = GetType(CEvrevo).GetMethod("GetWindowLong", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim Evrevo As New CEvrevo
+        Evrevo.EnableClickThru("Example", True)
+        Assert.Equal(&H20, CInt(GetWindowLong.Invoke(Nothing, New Object() {Widget.Handle.ToInt32, -20})) And &H20)
+        Evrevo.EnableClickThru("Example", False)
+        Assert.Equal(0, CInt(GetWindowLong.Invoke(Nothing, New Object() {Widget.Handle.ToInt32, -20})) And &H20)
     End Sub
 
 End Class
