@@ -16,6 +16,8 @@ Public Module ProgramStart
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "settings.xml"), Path.Combine(TestFolder, "settings.xml"))
         AppDataPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c)
         modMain.Start(Path.Combine(TestFolder, "settings.xml"))
+        ' A tray icon left for the finalizer crashes Mono's X11 driver at exit.
+        StartupForm.trayIcon.Visible = False
         AppSettings.SetNodeValue("evrevo/global/widgetdir", Path.Combine(TestFolder, "widgets"))
     End Sub
 
@@ -32,10 +34,44 @@ Public Module ProgramStart
     End Function
 
     ''' <summary>
-    ''' Opens a widget of the test folder through CEvrevo and waits for its window.
+    ''' Runs the action and closes the first dialog of type T that shows, on whatever thread, and
+    ''' gives that dialog.
+    ''' </summary>
+    Public Function RunAndCloseDialog(Of T As Form)(ByVal Action As Action) As T
+        Dim Found As T = Nothing
+        Dim Closer As New Timer
+        Closer.Interval = 100
+        AddHandler Closer.Tick, Sub()
+                                    Found = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                    If Found Is Nothing Then Return
+                                    Closer.Stop()
+                                    Found.BeginInvoke(New MethodInvoker(AddressOf Found.Close))
+                                End Sub
+        Closer.Start()
+        Action()
+        WaitFor(Function() Found IsNot Nothing)
+        Closer.Dispose()
+        Return Found
+    End Function
+
+    ''' <summary>
+    ''' Writes a widget into the test folder.
+    ''' </summary>
+    Public Sub WriteTestWidget(ByVal Name As String, ByVal Script As String)
+        StartProgram()
+        Dim Dir As String = Path.Combine(TestFolder, "widgets", Name & ".widget")
+        Directory.CreateDirectory(Dir)
+        File.WriteAllText(Path.Combine(Dir, Name & ".kap"), Script)
+        File.WriteAllText(Path.Combine(Dir, Name & ".config"), "<widgetroot><kapinfo><name>" & Name & "</name><language>vb.net</language></kapinfo></widgetroot>")
+    End Sub
+
+    ''' <summary>
+    ''' Opens a widget of the test folder through CEvrevo and waits for its window; one that is
+    ''' open already is given as it is.
     ''' </summary>
     Public Function OpenTestWidget(ByVal Name As String) As frmWidget
         StartProgram()
+        If OpenWidgetDict(Name) IsNot Nothing Then Return OpenWidgetDict(Name)
         Dim Evrevo As New CEvrevo
         Evrevo.OpenWidget(Path.Combine(TestFolder, "widgets", Name & ".widget", Name & ".kap"))
         WaitFor(Function() OpenWidgetDict(Name) IsNot Nothing AndAlso CType(OpenWidgetDict(Name), frmWidget).Visible)
