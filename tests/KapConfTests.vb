@@ -23,6 +23,8 @@ Public Class KapConfTests
     Public Sub Dispose() Implements IDisposable.Dispose
         form.Dispose()
         IO.File.Delete(tmpFile)
+        ' The program started for the other tests gets its settings back.
+        If TestFolder IsNot Nothing Then Evrevo.modMain.LoadSettings(Path.Combine(TestFolder, "settings.xml"))
     End Sub
 
     Private Function Find(ByVal name As String) As Control

@@ -19,6 +19,7 @@ Public Module ProgramStart
         ' A tray icon left for the finalizer crashes Mono's X11 driver at exit.
         StartupForm.trayIcon.Visible = False
         AppSettings.SetNodeValue("evrevo/global/widgetdir", Path.Combine(TestFolder, "widgets"))
+        AppSettings.Save()
     End Sub
 
     ''' <summary>

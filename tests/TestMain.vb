@@ -1,7 +1,8 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Runs every public method marked Fact and closes with the line "N passed, N failed".
+''' Runs every public method marked Fact, class by class in order of name, and closes with the
+''' line "N passed, N failed".
 ''' A name given as the first argument runs only the tests whose full name holds it.
 ''' </summary>
 Public Module TestMain
@@ -9,7 +10,7 @@ Public Module TestMain
     <STAThread>
     Public Sub Main(ByVal args As String())
         Dim passed As Integer = 0, failed As Integer = 0
-        For Each t As Type In GetType(TestMain).Assembly.GetTypes()
+        For Each t As Type In GetType(TestMain).Assembly.GetTypes().OrderBy(Function(x) x.FullName)
             If Not t.IsClass OrElse t.IsAbstract Then Continue For
             For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static)
                 If Not m.GetCustomAttributes(GetType(FactAttribute), True).Any() Then Continue For

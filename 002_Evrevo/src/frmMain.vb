@@ -151,7 +151,14 @@ Public Class frmMain
         For Each Widget As frmWidget In New ArrayList(OpenWidgetDict.Values)
             Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
         Next
-        Foreplay.Close()
+        ' frmForeplay can close only what it has built. Under Mono, NativeWindow.DestroyHandle
+        ' throws for a window that is not a control's; the window goes with the program anyway.
+        If _ForeplayShown Then
+            Try
+                Foreplay.Close()
+            Catch ex As InvalidCastException
+            End Try
+        End If
         trayIcon.Visible = False
         AppSettings.Save()
         Application.Exit()
