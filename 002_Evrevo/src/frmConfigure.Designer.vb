@@ -237,7 +237,6 @@ Partial Class frmConfigure
         '
         'cmdWidgetDir
         '
-        Me.cmdWidgetDir.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.cmdWidgetDir.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdWidgetDir.Location = New System.Drawing.Point(320, 128)
         Me.cmdWidgetDir.Name = "cmdWidgetDir"
@@ -576,7 +575,6 @@ Partial Class frmConfigure
         '
         'cmdBgImage
         '
-        Me.cmdBgImage.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.cmdBgImage.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdBgImage.Location = New System.Drawing.Point(312, 8)
         Me.cmdBgImage.Name = "cmdBgImage"
@@ -750,6 +748,7 @@ Partial Class frmConfigure
         '
         'frmConfigure
         '
+        Me.AutoScale = False
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(842, 528)
         Me.Controls.Add(Me.pnlAdvanced)

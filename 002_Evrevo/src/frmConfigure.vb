@@ -19,12 +19,6 @@ Public Class frmConfigure
     Public _Settings As CSettings
     Private _PanelLocation As Point
     Private _PanelSize As Size
-    ''' <summary>
-    ''' When the dialog is modal, the two "..." buttons have a DialogResult of Cancel, which starts
-    ''' a close after their Click runs. They set this flag so that Closing cancels that close once
-    ''' and then resets it.
-    ''' </summary>
-    Private _CancelClose As Boolean
 
 #Region "Evrevo Form Events"
     Private Const CS_DROPSHADOW As Long = &H20000
@@ -111,6 +105,8 @@ Public Class frmConfigure
         If Not ConfigSavedPoint.IsEmpty Then
             Me.Location = ConfigSavedPoint
         End If
+        ' Mono does not shrink the designer's larger layout size to MaximumSize by itself.
+        Me.Size = Me.MaximumSize
         'load items into listbox...
 
         Dim fs As System.IO.FileStream
@@ -163,6 +159,8 @@ Public Class frmConfigure
         ListBox1.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
 
         _Pen = New Pen(System.Drawing.SystemColors.ControlLight)
+        ' Every panel is shown where the General panel is laid out.
+        _PanelLocation = pnlGeneral.Location
         ' Selecting the first item raises SelectedIndexChanged, which shows the General panel.
         ListBox1.SelectedIndex = 0
 
@@ -216,7 +214,7 @@ Public Class frmConfigure
         ' the real state. The node is rewritten when OK is pressed.
         If Settings.StartOnStartup Then
             Dim szDIR As String
-            szDIR = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+            szDIR = StartupFolder()
             Dim fShortcut As New FileInfo(szDIR & "\Evrevo.lnk")
 
             If fShortcut.Exists Then
@@ -243,7 +241,8 @@ Public Class frmConfigure
             chkHideTray.Checked = True
         End If
 
-        If Settings.ForeplayAlwaysOnTop Then
+        ' Checked is the Standard behaviour (every widget above Foreplay), as cmdOk_Click reads it.
+        If Settings.ForeplayAlwaysOnTop = CAppSettings.KapsposeBehavior.Standard Then
             chkKapspose.Checked = True
         Else
             chkKapspose.Checked = False
@@ -330,13 +329,6 @@ Public Class frmConfigure
     End Sub
 
     Private Sub frmConfigure_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' This swallows the close that the browse buttons' Cancel result starts, and it does so
-        ' only once.
-        If _CancelClose Then
-            e.Cancel = True
-            _CancelClose = False
-            Exit Sub
-        End If
         ' The steps below run on every real close, whether OK or Cancel. The location is kept so
         ' frmConfigure_Load can reopen the dialog at the same place.
         Settings.ShowConfig = True
@@ -499,9 +491,6 @@ Public Class frmConfigure
         If f.ShowDialog() = DialogResult.OK Then
             txtWidgetDir.Text = f.SelectedPath
         End If
-        ' This is set whether or not a folder was picked, because the button's own Cancel result
-        ' closes the form in either case.
-        _CancelClose = True
         f.Dispose()
     End Sub
 
@@ -515,7 +504,6 @@ Public Class frmConfigure
                 txtBgImage.Text = f.FileName
             End If
         End If
-        _CancelClose = True
         f.Dispose()
         f = Nothing
     End Sub
@@ -1078,12 +1066,23 @@ Public Class frmConfigure
         Return strPath.ToString
     End Function
 
+    ''' <summary>
+    ''' The Startup folder. Mono has none (GetFolderPath gives ""), so there it is the desktop's
+    ''' autostart folder, ~/.config/autostart, made when missing.
+    ''' </summary>
+    Private Function StartupFolder() As String
+        StartupFolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+        If StartupFolder = "" Then
+            StartupFolder = Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart")).FullName
+        End If
+    End Function
+
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
 
         Dim szDIR As String
         'check startup settings
         If Settings.StartOnStartup <> chkWinStartup.Checked Then
-            szDIR = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+            szDIR = StartupFolder()
 
             If chkWinStartup.Checked = False Then
                 'Remove 'Startup' shortcut from link
