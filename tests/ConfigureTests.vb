@@ -9,15 +9,25 @@ Imports Evrevo
 Public Class ConfigureTests
     Implements IDisposable
 
+    Private Shared _Main As frmMain
     Private _File As String = Path.GetTempFileName()
+    Private _StartupForm As frmMain = StartupForm
+    Private _Settings As CAppSettings = Settings
+    Private _AppSettings As CSettings = AppSettings
+    Private _Language As CLanguage = Language
 
+    ''' <summary>
+    ''' A main window of the tests' own and the test's settings in the globals, which Dispose
+    ''' gives back as they were.
+    ''' </summary>
     Public Sub New()
         AppDataPath = Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
         File.Copy(AppDataPath & "/settings.xml", _File, True)
         Settings = New CAppSettings
         Language = New CLanguage
         LoadSettings(_File)
-        If StartupForm Is Nothing Then StartupForm = New frmMain
+        If _Main Is Nothing Then _Main = New frmMain
+        StartupForm = _Main
     End Sub
 
     ''' <summary>
@@ -26,8 +36,12 @@ Public Class ConfigureTests
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         File.Delete(_File)
-        StartupForm.Visible = False
-        CType(GetType(frmMain).GetProperty("trayIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(StartupForm), NotifyIcon).Visible = False
+        _Main.Visible = False
+        CType(GetType(frmMain).GetProperty("trayIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_Main), NotifyIcon).Visible = False
+        StartupForm = _StartupForm
+        Settings = _Settings
+        AppSettings = _AppSettings
+        Language = _Language
     End Sub
 
     Private Shared Function Open() As frmConfigure
@@ -138,8 +152,6 @@ Public Class ConfigureTests
             Assert.Contains("&Konfigurieren", StartupForm.Menu.MenuItems(0).MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
         Finally
             File.Delete(LangFile)
-            Language = New CLanguage
-            StartupForm.LoadLanguage()
         End Try
     End Sub
 
