@@ -212,6 +212,8 @@ Public Class MessageBox
         End If
 
         cmdYes.Location = New System.Drawing.Point(cmdOK.Left - cmdOK.Width - 5, Me.ClientSize.Height - 5 - cmdYes.Height)
+        ' YesNo sits one slot further right, as the constructor places it.
+        If _MessageStyle = MessageStyle.YesNo Then cmdYes.Location = cmdNo.Location : cmdNo.Location = cmdCancel.Location
 
         'obtain the height required for dialog  '
         'GDI+ string measurement                '

@@ -60,6 +60,8 @@ Public Module modMain
 
         DebugConsole = New Carbon.DebugConsole
         DebugConsole.MainForm = StartupForm
+        DebugConsole.Show()
+        DebugConsole.Hide()
 
         RegisterHotkeys()
 
