@@ -20,7 +20,7 @@ Partial Public Class frmMain
         '
         'frmMain
         '
-        Me.ClientSize = New System.Drawing.Size(320, 0)
+        Me.ClientSize = New System.Drawing.Size(320, 40)
         Me.Menu = Me.mnuMain
         Me.Name = "frmMain"
         Me.Text = "Evrevo"
