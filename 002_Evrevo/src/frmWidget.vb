@@ -532,6 +532,8 @@ Public Class frmWidget
             Timer.Dispose()
         Next
         RemoveToolTip()
+        ' Mono leaves an owned form open when its owner closes.
+        If _Controls IsNot Nothing Then _Controls.Close()
         If _Engine IsNot Nothing Then _Engine.Dispose()
         MyBase.OnFormClosed(e)
     End Sub
