@@ -82,6 +82,8 @@ Public Class CWidgetThread
     Public Sub Load()
         Dim szName As String = _WidgetEntry.szWidgetName
         _Thread = Thread.CurrentThread
+        ' A widget's thread does not keep the program alive once its main loop has ended.
+        _Thread.IsBackground = True
         Try
             _Widget = New frmWidget(_WidgetEntry)
 
@@ -124,11 +126,12 @@ Public Class CWidgetThread
     End Sub
 
     ''' <summary>
-    ''' Removes the widget's tab; the tabs after it move down one place.
+    ''' Removes the widget's tab; the tabs after it move down one place. Posted, not waited for:
+    ''' at Quit the main form is busy closing this widget.
     ''' </summary>
     Private Sub RemoveTab()
         SyncLock ConsoleLock
-            StartupForm.Invoke(New Action(Of Integer)(AddressOf DebugConsole.RemoveTab), ConsoleIndex)
+            StartupForm.BeginInvoke(New Action(Of Integer)(AddressOf DebugConsole.RemoveTab), ConsoleIndex)
             For Each Widget As frmWidget In New ArrayList(OpenWidgetDict.Values)
                 If Widget.ConsoleIndex > ConsoleIndex Then Widget.ConsoleIndex -= 1
             Next

@@ -161,7 +161,9 @@ Public Class frmMain
         End If
         trayIcon.Visible = False
         AppSettings.Save()
-        Application.Exit()
+        ' Not Application.Exit: the debug console cancels every close (it only hides), and that
+        ' would cancel the exit too.
+        Application.ExitThread()
     End Sub
 
 #End Region

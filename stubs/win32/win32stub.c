@@ -18,8 +18,12 @@
 /* user32: messages go to System.Windows.Forms.XplatUI.SendMessage(IntPtr, Msg, IntPtr, IntPtr) */
 static MonoMethod *send;
 
-static int send_message(intptr_t hwnd, int msg, intptr_t wparam, intptr_t lparam) {
-    mono_thread_attach(mono_get_root_domain());
+/* Mono's own, exported but not in its installed headers: a P/Invoke runs in the blocking state,
+ * and calling back into the runtime from it must leave that state first. */
+void *mono_threads_enter_gc_unsafe_region(void **stackdata);
+void mono_threads_exit_gc_unsafe_region(void *cookie, void **stackdata);
+
+static int dispatch(intptr_t hwnd, int msg, intptr_t wparam, intptr_t lparam) {
     if (!send) {
         MonoAssemblyName *n = mono_assembly_name_new("System.Windows.Forms");
         MonoAssembly *a = mono_assembly_loaded(n);
@@ -34,6 +38,13 @@ static int send_message(intptr_t hwnd, int msg, intptr_t wparam, intptr_t lparam
     MonoObject *r = mono_runtime_invoke(send, NULL, args, &exc);
     if (exc || !r) return 0;
     return (int)*(intptr_t *)mono_object_unbox(r);
+}
+
+static int send_message(intptr_t hwnd, int msg, intptr_t wparam, intptr_t lparam) {
+    void *stackdata, *cookie = mono_threads_enter_gc_unsafe_region(&stackdata);
+    int result = dispatch(hwnd, msg, wparam, lparam);
+    mono_threads_exit_gc_unsafe_region(cookie, &stackdata);
+    return result;
 }
 
 int SendMessageA(int hwnd, int msg, int wparam, int lparam) { return send_message(hwnd, msg, wparam, lparam); }
