@@ -19,11 +19,9 @@ Public Class WidgetDialogTests
         "Widget.Left = 100 + Len(Settings.GetSettingNode(""widgetroot/text""))" & vbCrLf & "End Sub" & vbCrLf & "End Module"
 
     Public Sub New()
-        StartProgram()
+        WriteTestWidget("DialogTest", Script)
         _Widgets = Path.Combine(TestFolder, "widgets")
         _Config = Path.Combine(_Widgets, "DialogTest.widget", "DialogTest.config")
-        Directory.CreateDirectory(Path.GetDirectoryName(_Config))
-        File.WriteAllText(Path.ChangeExtension(_Config, ".kap"), Script)
         Dim Rows As String = String.Concat(Types.Select(Function(t) "<" & t & "><type>" & t & "</type><name>" & t & "</name><path>" & t & "</path>" &
             If(t = "color", "<nodetype>attribute</nodetype><nodename>value</nodename>", "") &
             If(t = "select", "<option>one</option><option>two</option>", "") & If(t = "list", "<nodename>item</nodename>", "") & "</" & t & ">"))
