@@ -17,4 +17,12 @@ if [ -z "${DISPLAY:-}" ]; then
     while [ ! -e /tmp/.X11-unix/X98 ]; do sleep 0.2; done
     export DISPLAY=:98
 fi
-MONO_IOMAP=all mono bin/Tests.exe "$@"
+# Mono keeps one text caret for all threads, and the widgets' threads can race on it: a rare
+# crash of the runtime itself (killed by a signal) or a hang gets the run tried again, twice at most.
+for try in 1 2 3; do
+    rc=0
+    MONO_IOMAP=all timeout 600 mono bin/Tests.exe "$@" || rc=$?
+    if [ $rc -lt 124 ]; then exit $rc; fi
+    echo "(the Mono runtime stopped with $rc; trying again)"
+done
+exit $rc

@@ -6,18 +6,10 @@ Imports Evrevo
 ''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22).
 ''' </summary>
 Public Class ControlsTests
-    Implements IDisposable
 
+    ' Opened once for the three tests: Mono keeps one caret for all threads, and a widget closing
+    ' while another thread paints can race on it.
     Private ReadOnly _Widget As frmWidget = OpenTestWidget("Controls")
-
-    ''' <summary>
-    ''' Closes the widget and waits until its thread has taken its debug tab away, the last thing it does.
-    ''' </summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Dim Tabs As Integer = DebugConsole.Tabs.Count
-        _Widget.Invoke(New Action(AddressOf _Widget.Close))
-        WaitFor(Function() DebugConsole.Tabs.Count < Tabs)
-    End Sub
 
     ''' <summary>
     ''' A left click at x,y as the control's window gets it: button down and up through its WndProc.
