@@ -122,7 +122,7 @@ Public Class CWidget
 
     '''<summary>Alerts the user with Evrevo</summary>
     Public Function Alert(ByVal Title As String, ByVal Message As String, Optional ByVal More As String = "", Optional ByVal Type As CWidget.NotifyType = CWidget.NotifyType.Evrevo, Optional ByVal File As String = "")
-        oWidget.Alert(Title, Message, More, CType(Type, frmWidget.NotifyType), File)
+        oWidget.Alert(Title, Message, More, CType(Type, CAppSettings.NotifyType), File)
     End Function
 
     '''<summary>Creates a new timer</summary>

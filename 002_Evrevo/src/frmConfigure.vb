@@ -1293,7 +1293,7 @@ Public Class frmConfigure
             x.Save(Application.ExecutablePath & ".config")
             x = Nothing
         Catch ex As Exception
-            StartupForm.Alert("Error Changing Settings", "Sorry, but your account does not have the proper permissions to turn off" & vbCrLf & "Multiple User Support within Evrevo", "", frmMain.NotifyType.Evrevo, "")
+            StartupForm.Alert("Error Changing Settings", "Sorry, but your account does not have the proper permissions to turn off" & vbCrLf & "Multiple User Support within Evrevo", "", CAppSettings.NotifyType.Evrevo, "")
         End Try
     End Sub
 

@@ -18,17 +18,6 @@ Public Class frmMain
         Public szWidgetName As String
     End Structure
 
-    ''' <summary>
-    ''' The same values as CWidget.NotifyType and CAppSettings.NotifyType.
-    ''' </summary>
-    Public Enum NotifyType As Integer
-        Critical = 0
-        Alert = 1
-        Info = 2
-        Evrevo = 3
-        Widget = 4
-    End Enum
-
 #End Region
 
 #Region "Vars"
@@ -168,7 +157,7 @@ Public Class frmMain
 
 #End Region
 
-    Public Sub Alert(ByVal Title As String, ByVal Message As String, ByVal More As String, ByVal Type As NotifyType, ByVal File As String)
+    Public Sub Alert(ByVal Title As String, ByVal Message As String, ByVal More As String, ByVal Type As CAppSettings.NotifyType, ByVal File As String)
         Dim Box As New CAlert(Carbon.DialogBase.MessageStyle.Ok, Message, Title, More, Me)
         Box.ShowShadow = ShowShadow()
         Box.ShowDialog()

@@ -304,7 +304,7 @@ Partial Public Class frmSettings
         sb.Append(vbNewLine)
         sb.Append(vbNewLine)
         sb.Append("Please check your [widget].config file and correct this.")
-        _Owner.Alert("Widget Settings Error", "The widget has an invalid <widgetdialog> entry!", sb.ToString, frmWidget.NotifyType.Widget, "")
+        _Owner.Alert("Widget Settings Error", "The widget has an invalid <widgetdialog> entry!", sb.ToString, CAppSettings.NotifyType.Widget, "")
         Return False
 
     End Function

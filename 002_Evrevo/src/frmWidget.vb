@@ -10,17 +10,6 @@ Public Class frmWidget
 #Region "Types"
 
     ''' <summary>
-    ''' The same values as CWidget.NotifyType, which is cast to this.
-    ''' </summary>
-    Public Enum NotifyType As Integer
-        Critical = 0
-        Alert = 1
-        Info = 2
-        Evrevo = 3
-        Widget = 4
-    End Enum
-
-    ''' <summary>
     ''' Window levels, in the order of Language.wwAlwaysOnTop, wwRegularLevel, wwSendToBack and
     ''' wwHide.
     ''' </summary>
@@ -195,7 +184,7 @@ Public Class frmWidget
     Private Sub Engine_Error(ByVal [error] As Microsoft.Vsa.IVsaError)
         Dim More As String = String.Format("Line {0}, column {1}: {2}", [error].Line, [error].StartColumn, [error].LineText)
         _Console.Write([error].Description & " (" & More & ")", CWidgetConsole.LINE_PRIORITY.Red)
-        If Not _Evaluating Then Alert(Language.alertsWidgetError, WidgetName & ": " & [error].Description, More, NotifyType.Widget, ScriptFile)
+        If Not _Evaluating Then Alert(Language.alertsWidgetError, WidgetName & ": " & [error].Description, More, CAppSettings.NotifyType.Widget, ScriptFile)
     End Sub
 
     ''' <summary>
@@ -236,22 +225,6 @@ Public Class frmWidget
     Public Sub UpdateLayers()
         Opacity = WidgetTransLevel / 255
         Invalidate()
-    End Sub
-
-    ''' <summary>
-    ''' CEvrevo's names for WidgetTransLevel and UpdateLayers.
-    ''' </summary>
-    Public Property Transparency() As Integer
-        Get
-            Return WidgetTransLevel
-        End Get
-        Set(ByVal Value As Integer)
-            WidgetTransLevel = Value
-        End Set
-    End Property
-
-    Public Sub UpdateWidget()
-        UpdateLayers()
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
@@ -329,7 +302,7 @@ Public Class frmWidget
         Threading.Thread.Sleep(Interval)
     End Sub
 
-    Public Sub Alert(ByVal Title As String, ByVal Message As String, ByVal More As String, ByVal Type As NotifyType, ByVal File As String)
+    Public Sub Alert(ByVal Title As String, ByVal Message As String, ByVal More As String, ByVal Type As CAppSettings.NotifyType, ByVal File As String)
         ' CAlert enables the widget again when it closes.
         Me.Enabled = False
         Dim Box As New CAlert(Carbon.DialogBase.MessageStyle.Ok, Message, Title, More, Me)
