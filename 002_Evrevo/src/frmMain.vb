@@ -90,7 +90,7 @@ Public Class frmMain
 
     Private Sub mnuOpen_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim dlg As New OpenFileDialog
-        dlg.InitialDirectory = WidgetDirectory()
+        dlg.InitialDirectory = frmWidget.WidgetDirectory()
         dlg.Filter = "Widgets (*.kap)|*.kap"
         If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Evrevo.OpenWidget(dlg.FileName)
@@ -105,7 +105,7 @@ Public Class frmMain
         Dim Entries As New ArrayList
         Dim Dir As DirectoryInfo
 
-        For Each Dir In New DirectoryInfo(WidgetDirectory()).GetDirectories("*.widget")
+        For Each Dir In New DirectoryInfo(frmWidget.WidgetDirectory()).GetDirectories("*.widget")
             Dim Entry As SWidgetEntry
             Entry.szWidgetDir = Dir.Name.Replace(".widget", "")
             Entry.szKapName = Entry.szWidgetDir
@@ -117,19 +117,10 @@ Public Class frmMain
 
         Menu.MenuItems.Clear()
         For Each Entry As SWidgetEntry In Entries
-            Dim KapFile As String = WidgetDirectory() & "/" & Entry.szWidgetDir & ".widget/" & Entry.szKapName & ".kap"
+            Dim KapFile As String = frmWidget.WidgetDirectory() & "/" & Entry.szWidgetDir & ".widget/" & Entry.szKapName & ".kap"
             Menu.MenuItems.Add(Entry.szWidgetName, Sub() Evrevo.OpenWidget(KapFile))
         Next
     End Sub
-
-    ''' <summary>
-    ''' The widgetdir setting, or the widgets folder beside the program.
-    ''' </summary>
-    Private Function WidgetDirectory() As String
-        Dim Dir As String = AppSettings.GetSettingNode("evrevo/global/widgetdir")
-        If Dir.Length = 0 Then Dir = AppDataPath & "/widgets"
-        Return Dir
-    End Function
 
     Private Sub mnuConfigure_Click(ByVal sender As Object, ByVal e As EventArgs)
         Evrevo.Config()
