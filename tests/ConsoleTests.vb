@@ -12,10 +12,11 @@ Public Class ConsoleTests
     <Fact>
     Public Sub ScriptLinesEvalAndExecReachTheWidgetsTab()
         WriteTestWidget("Talker", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
-            "Widget.Width = 123" & vbCrLf & "Console.Write(""hello from the script"", 1)" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+            "Widget.Width = 123" & vbCrLf & "For i As Integer = 1 To 30" & vbCrLf & "Console.Write(""hello from the script "" & i, 1)" & vbCrLf & _
+            "Next" & vbCrLf & "End Sub" & vbCrLf & "End Module")
         Dim Widget As frmWidget = OpenTestWidget("Talker")
         Assert.Equal("Talker", DebugConsole.Tabs(Widget.ConsoleIndex).Text)
-        Assert.Contains("hello from the script", TabText(Widget))
+        Assert.True(WaitFor(Function() TabText(Widget).Contains("hello from the script 30")), TabText(Widget))
 
         StartupForm.Eval("Widget.Width * 2", Widget.ScriptFile)
         Assert.True(WaitFor(Function() TabText(Widget).Contains("246")), TabText(Widget))

@@ -16,11 +16,11 @@ Public Class ControlsTests
     ''' </summary>
     Private Sub Click(ByVal Target As Control, ByVal x As Integer, ByVal y As Integer)
         Dim WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
-        _Widget.Invoke(Sub()
-                           For Each Msg As Integer In {&H201, &H202}
-                               WndProc.Invoke(Target, New Object() {Message.Create(Target.Handle, Msg, New IntPtr(1), New IntPtr(y << 16 Or x))})
-                           Next
-                       End Sub)
+        Target.Invoke(Sub()
+                          For Each Msg As Integer In {&H201, &H202}
+                              WndProc.Invoke(Target, New Object() {Message.Create(Target.Handle, Msg, New IntPtr(1), New IntPtr(y << 16 Or x))})
+                          Next
+                      End Sub)
     End Sub
 
     Private ReadOnly Property NameBox() As Control
@@ -34,6 +34,22 @@ Public Class ControlsTests
         Assert.Equal("Your name", NameBox.Text)
         Click(NameBox, 5, 5)
         Assert.Equal("", NameBox.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptAddsEveryControlTypeAndCheckBoxClickReachesIt()
+        WriteTestWidget("AllTypes", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
+            "For i As Integer = 0 To 4" & vbCrLf & "Controls.AddControl(i, ""c"" & i).Top = i * 20" & vbCrLf & "Next" & vbCrLf & _
+            "Controls.Show()" & vbCrLf & "End Sub" & vbCrLf & _
+            "Sub c4_OnClick()" & vbCrLf & "Widget.Left = 44" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("AllTypes")
+        Dim Form As Form = Widget.OwnedForms(0)
+        ' The image is kept off the form.
+        Assert.Equal({"c0", "c1", "c3", "c4"}, Form.Controls.Cast(Of Control).Select(Function(c) c.Name).ToArray)
+        Assert.IsType(Of CheckBox)(Form.Controls("c4"))
+        Click(Form.Controls("c4"), 5, 5)
+        Assert.True(WaitFor(Function() Widget.Left = 44, 10))
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
     End Sub
 
     <Fact>

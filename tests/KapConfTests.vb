@@ -51,13 +51,26 @@ Public Class KapConfTests
             Find("txtSnap").Text = "15"
             Find("txtAboutTextSize").Text = "9"
             CType(Find("cmbAlertEffect"), ComboBox).SelectedIndex = 2
+            Find("txtEffectInt").Text = "20"
+            Find("txtEffectInc").Text = "5"
             CType(Find("cmdOk"), Button).PerformClick()
+
+            ' Reopened, the dialog shows the new interval and increment, and its OK keeps them.
+            Using second As New Evrevo.frmKapConf
+                second.oSettings = Evrevo.modMain.AppSettings
+                second.Show()
+                Assert.Equal("20", second.Controls.Find("txtEffectInt", True)(0).Text)
+                Assert.Equal("5", second.Controls.Find("txtEffectInc", True)(0).Text)
+                CType(second.Controls.Find("cmdOk", True)(0), Button).PerformClick()
+            End Using
 
             Dim saved As New Evrevo.CSettings(tmpFile)
             Assert.Equal("1", saved.GetSettingNode("evrevo/global/widgets/snaptoscreen"))
             Assert.Equal("15", saved.GetSettingNode("evrevo/global/widgets/snapdistance"))
             Assert.Equal("9", saved.GetSettingNode("evrevo/global/aboutboxen/aboutsize"))
             Assert.Equal("2", saved.GetSettingNode("evrevo/global/alerts/effect"))
+            Assert.Equal("20", saved.GetSettingNode("evrevo/global/alerts/interval"))
+            Assert.Equal("5", saved.GetSettingNode("evrevo/global/alerts/increment"))
             Assert.Equal("1", saved.GetSettingNode("evrevo/global/winstartup"))
             Assert.True(Evrevo.modMain.Settings.SnapToScreenEdges)
             Assert.Equal(15, Evrevo.modMain.Settings.SnapToScreenDistance)

@@ -56,6 +56,20 @@ Public Class WidgetTests
     End Sub
 
     <Fact>
+    Public Sub ScriptHidesAnotherWidgetByName()
+        Dim Other As frmWidget = OpenTestWidget("Example")
+        WriteTestWidget("Hider", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
+            "Evrevo.WindowLevel(""Example"", 3)" & vbCrLf & "Widget.Left = 9" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("Hider")
+        Assert.True(WaitFor(Function() Widget.Left = 9, 10))
+        Assert.False(Other.Visible)
+        Dim Evrevo As New CEvrevo
+        Evrevo.WindowLevel("Example", 1)
+        Assert.True(Other.Visible)
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
+    End Sub
+
+    <Fact>
     Public Sub ScriptErrorAlertsInsteadOfWindow()
         WriteTestWidget("Broken", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & "Dim x As = 1" & vbCrLf & "End Sub" & vbCrLf & "End Module")
         Dim Evrevo As New CEvrevo

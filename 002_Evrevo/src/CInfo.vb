@@ -6,7 +6,7 @@ Public Class CInfo
 
     '''<summary>Creates a new instance of the widget object</summary>
     Sub New(ByVal szDir As String)
-        szWidgetPath = Application.ExecutablePath.Replace("Evrevo.exe", "") & "widgets\" & szDir & ".widget\"
+        szWidgetPath = frmWidget.WidgetDirectory() & "/" & szDir & ".widget/"
     End Sub
 
     '''<summary>Returns the path to the local widget directory (/widgets/widgetname.widget/)</summary>

@@ -91,7 +91,7 @@ Public Class CWidget
     ' I broke my skull on this function
     Public Property Transparency() As Integer
         Get
-            Return CInt(((oWidget.WidgetTransLevel / 255) * 100))
+            Return CInt(100 - ((oWidget.WidgetTransLevel / 255) * 100))
         End Get
         Set(ByVal Value As Integer)
             If Value > 100 Then

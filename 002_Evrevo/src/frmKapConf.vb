@@ -99,6 +99,8 @@ Public Class frmKapConf
 
         mbPosition = cmbAlertPosition.SelectedIndex
         mbEffect = cmbAlertEffect.SelectedIndex
+        mbInterval = txtEffectInt.Text
+        mbIncrement = txtEffectInc.Text
 
         Settings.ShowConfig = True
 

@@ -1256,7 +1256,8 @@ Partial Public Class frmSettings
 
         prefFont.Font = btn.DialogFont
 
-        Dim drRetVal As DialogResult = prefFont.ShowDialog()
+        ' Shown from the main form's thread: Mono often never shows it from a widget's thread.
+        Dim drRetVal As DialogResult = StartupForm.Invoke(New Func(Of DialogResult)(AddressOf prefFont.ShowDialog))
 
         If drRetVal = DialogResult.OK Then
             btn.DialogFont = prefFont.Font

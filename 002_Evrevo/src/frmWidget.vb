@@ -89,14 +89,19 @@ Public Class frmWidget
         Me.Text = WidgetName
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
         Me.ShowInTaskbar = False
-        Me.StartPosition = FormStartPosition.CenterScreen
+        ' Placed here rather than at Show, so that a position the script's OnLoad sets stands.
+        Me.StartPosition = FormStartPosition.Manual
         Me.AllowDrop = True
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.OptimizedDoubleBuffer, True)
         Me.ClientSize = New Size(100, 100)
         _Bitmap = New Bitmap(ClientSize.Width, ClientSize.Height)
         _Graphics = New CGraphics(_Bitmap)
+        Dim Area As Rectangle = Screen.PrimaryScreen.WorkingArea
+        Me.Location = New Point(Area.Left + (Area.Width - Width) \ 2, Area.Top + (Area.Height - Height) \ 2)
 
         BuildMenu()
+        ' The handle is made here, on the widget's own thread, so a listed widget can be invoked.
+        CreateHandle()
     End Sub
 
     ''' <summary>
@@ -222,7 +227,14 @@ Public Class frmWidget
 
 #Region "Drawing"
 
+    ''' <summary>
+    ''' Called by CEvrevo from other threads too; it runs on the widget's own.
+    ''' </summary>
     Public Sub UpdateLayers()
+        If InvokeRequired Then
+            Invoke(New MethodInvoker(AddressOf UpdateLayers))
+            Return
+        End If
         Opacity = WidgetTransLevel / 255
         Invalidate()
     End Sub
@@ -274,6 +286,10 @@ Public Class frmWidget
 #Region "Window"
 
     Public Sub UpdateWindowLevel()
+        If InvokeRequired Then
+            Invoke(New MethodInvoker(AddressOf UpdateWindowLevel))
+            Return
+        End If
         Select Case WidgetWindowLevel
             Case LEVEL_TOP
                 TopMost = True
@@ -451,7 +467,15 @@ Public Class frmWidget
         mnuWidget.MenuItems.Add(Language.wmClose, AddressOf ItemClose_Click)
     End Sub
 
+    ''' <summary>
+    ''' The three items that CEvrevo also calls by name, from other threads: each opens its
+    ''' dialog on the widget's own thread.
+    ''' </summary>
     Public Sub ItemSettings_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If InvokeRequired Then
+            BeginInvoke(New EventHandler(AddressOf ItemSettings_Click), sender, e)
+            Return
+        End If
         ' frmSettings enables the widget again when it closes.
         Me.Enabled = False
         Dim Dialog As New frmSettings(_Config, Me)
@@ -459,6 +483,10 @@ Public Class frmWidget
     End Sub
 
     Public Sub ItemWindowSettings_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If InvokeRequired Then
+            BeginInvoke(New EventHandler(AddressOf ItemWindowSettings_Click), sender, e)
+            Return
+        End If
         Dim Dialog As New frmWidgetWindow(Me)
         Dialog.ShowDialog()
     End Sub
@@ -468,6 +496,10 @@ Public Class frmWidget
     ''' the config named after it, and opens the copy.
     ''' </summary>
     Public Sub ItemClone_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If InvokeRequired Then
+            BeginInvoke(New EventHandler(AddressOf ItemClone_Click), sender, e)
+            Return
+        End If
         Dim NewName As String
         If Settings.InputCloneName Then
             Dim Input As New frmInput("Name of the new widget:", Language.wmClone.Replace("&", ""), _Entry.szWidgetDir & "2", frmInput.SInputValidation.File)

@@ -376,9 +376,13 @@ Public Class CControls
         ' events.
         AddKeyHandlers(Control)
       Case KControlType.LABEL
+        Control = New System.Windows.Forms.Label
       Case KControlType.IMAGE
+        Control = New System.Windows.Forms.PictureBox
       Case KControlType.DROPDOWN
+        Control = New System.Windows.Forms.ComboBox
       Case KControlType.CHECKBOX
+        Control = New System.Windows.Forms.CheckBox
     End Select
 
     AddMouseHandlers(Control)

@@ -73,8 +73,13 @@ Public Class HoverBalloon : Implements IDisposable
         If (Not disposed) Then
             If (disposing) Then
             End If
-            ' The disposed flag makes repeat calls do nothing after the first.
-            m_tool.DestroyHandle()
+            ' The disposed flag makes repeat calls do nothing after the first. Under Mono,
+            ' NativeWindow.DestroyHandle throws for a window that is not a control's; the window
+            ' goes with the program anyway.
+            Try
+                m_tool.DestroyHandle()
+            Catch ex As InvalidCastException
+            End Try
         End If
         disposed = True
     End Sub
