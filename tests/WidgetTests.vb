@@ -56,6 +56,27 @@ Public Class WidgetTests
     End Sub
 
     <Fact>
+    Public Sub ToolTipSetTwiceRemovedAndSetAgainThenWidgetCloses()
+        WriteTestWidget("Tips", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
+            "Widget.SetToolTip(""a"")" & vbCrLf & "Widget.SetToolTip(""b"")" & vbCrLf & "Widget.RemoveToolTip()" & vbCrLf & _
+            "Widget.SetToolTip(""c"")" & vbCrLf & "Widget.Left = 11" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("Tips")
+        Assert.True(WaitFor(Function() Widget.Left = 11, 10))
+        ' Closing takes the last tooltip away too.
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
+        Assert.True(WaitFor(Function() OpenWidgetDict("Tips") Is Nothing, 10))
+    End Sub
+
+    <Fact>
+    Public Sub PositionSetInOnLoadStands()
+        WriteTestWidget("Placed", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
+            "Widget.Left = 100" & vbCrLf & "Widget.Top = 200" & vbCrLf & "End Sub" & vbCrLf & "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("Placed")
+        Assert.Equal(New Point(100, 200), Widget.Location)
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
+    End Sub
+
+    <Fact>
     Public Sub ScriptHidesAnotherWidgetByName()
         Dim Other As frmWidget = OpenTestWidget("Example")
         WriteTestWidget("Hider", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
