@@ -21,14 +21,10 @@ Public Class CWidgetConsole
     End Sub
 
     ''' <summary>
-    ''' A line that scrolls the tab makes Mono's X11 driver wait for an event of the X server that
-    ''' the message loop of any other widget's thread can take first, and it waits for ever. Under
-    ''' Mono the line is added while it holds the lock that the driver takes to read those events.
+    ''' A line scrolls the tab, so it is added under XlibLock.
     ''' </summary>
     Private Shared Sub AddLine(ByVal TabIndex As Integer, ByVal Text As String, ByVal Color As Color)
-        Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Dim XlibLock As Object = If(Driver Is Nothing, Nothing, Driver.GetField("XlibLock", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
-        SyncLock If(XlibLock, New Object)
+        SyncLock XlibLock()
             DebugConsole.AddLine(TabIndex, Text, Color)
         End SyncLock
     End Sub

@@ -307,6 +307,15 @@ Public Class frmWidget
     End Sub
 
     ''' <summary>
+    ''' A window manager that raises the widget as it activates it, raises it over its CControls
+    ''' form too (it was shown before the widget, so the manager does not keep it above).
+    ''' </summary>
+    Protected Overrides Sub OnActivated(ByVal e As EventArgs)
+        If _Controls IsNot Nothing AndAlso _Controls.Visible Then _Controls.BringToFront()
+        MyBase.OnActivated(e)
+    End Sub
+
+    ''' <summary>
     ''' The CControls form stays on the widget as it moves.
     ''' </summary>
     Protected Overrides Sub OnLocationChanged(ByVal e As EventArgs)

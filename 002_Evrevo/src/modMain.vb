@@ -156,6 +156,18 @@ Public Module modMain
     End Sub
 
     ''' <summary>
+    ''' A text box or list that scrolls makes Mono's X11 driver wait for an event of the X server
+    ''' that the message loop of any other widget's thread can take first, and then it waits for
+    ''' ever. Code that scrolls one holds this lock, which the driver takes to read those events;
+    ''' elsewhere it is an object of its own.
+    ''' </summary>
+    Public Function XlibLock() As Object
+        Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
+        If Driver Is Nothing Then Return New Object
+        Return Driver.GetField("XlibLock", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+    End Function
+
+    ''' <summary>
     ''' Drop shadows everywhere but on Windows 2000, as Carbon's dialogs do.
     ''' </summary>
     Public Function ShowShadow() As Boolean
