@@ -1,10 +1,13 @@
 #!/usr/bin/env bash
-# Installs what is missing (Mono, Xvfb), builds everything and runs the tests under Mono.
+# Installs what is missing (Mono, Xvfb, Xlib's headers for the Windows DLL stand-in, xdotool for a test's
+# key press), builds everything and runs the tests under Mono.
 set -eu
 cd "$(dirname "$0")"
 need=""
 command -v mono >/dev/null || need="mono-complete"
 command -v Xvfb >/dev/null || need="$need xvfb"
+command -v xdotool >/dev/null || need="$need xdotool"
+[ -e /usr/include/X11/Xlib.h ] || need="$need libx11-dev"
 if [ -n "$need" ]; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null

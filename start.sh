@@ -9,6 +9,7 @@ command -v mono >/dev/null || need="mono-complete"
 command -v Xvfb >/dev/null || need="$need xvfb"
 command -v openbox >/dev/null || need="$need openbox"
 command -v trayer >/dev/null || need="$need trayer"
+[ -e /usr/include/X11/Xlib.h ] || need="$need libx11-dev"
 if [ -n "$need" ]; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null

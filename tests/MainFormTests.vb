@@ -1,33 +1,36 @@
-Imports System.Reflection
 Imports Evrevo
 
 ''' <summary>
-''' The main form's hotkeys and Foreplay.
+''' The main form's hotkeys and Foreplay, with real key presses and clicks on the test display.
 ''' </summary>
 Public Class MainFormTests
 
-    Private Sub SendToMainForm(ByVal Msg As Integer, ByVal WParam As Integer)
-        Dim WndProc As MethodInfo = GetType(frmMain).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
-        WndProc.Invoke(StartupForm, New Object() {Message.Create(StartupForm.Handle, Msg, New IntPtr(WParam), IntPtr.Zero)})
+    Private Sub XDoTool(ByVal Arguments As String)
+        Diagnostics.Process.Start("xdotool", Arguments).WaitForExit()
     End Sub
 
+    Private Function ScreenColor(ByVal x As Integer, ByVal y As Integer) As Integer
+        Using Shot As New Bitmap(1, 1)
+            Using g As Graphics = Graphics.FromImage(Shot)
+                g.CopyFromScreen(x, y, 0, 0, Shot.Size)
+            End Using
+            Return Shot.GetPixel(0, 0).ToArgb
+        End Using
+    End Function
+
     <Fact>
-    Public Sub ForeplayHotkeyShowsItAndItsClickEndsIt()
+    Public Sub ForeplayKeyShowsItAndItsClickEndsIt()
         StartProgram()
         Settings.ForeplayBgColor = True
         Settings.ForeplayColor = "#FF0000"
-        SendToMainForm(&H312, 100002)
-        Assert.True(Settings.ForeplayActive)
-
-        ' Mono's X11 driver maps no window that isn't a control's, so the picture is checked.
-        Dim Foreplay As Object = GetType(frmMain).GetField("Foreplay", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(StartupForm)
-        Dim Picture As Bitmap = GetType(frmForeplay).GetField("_Bg", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Foreplay)
-        Assert.Equal(Color.Red.ToArgb, Picture.GetPixel(3, 3).ToArgb)
+        XDoTool("key " & Settings.ForeplayKey)
+        Assert.True(WaitFor(Function() Settings.ForeplayActive, 10))
+        Assert.True(WaitFor(Function() ScreenColor(5, 5) = Color.Red.ToArgb, 10), "the overlay shows in its colour")
 
         ' frmForeplay tells the main form on a mouse release.
-        Dim WndProc As MethodInfo = GetType(frmForeplay).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
-        WndProc.Invoke(Foreplay, New Object() {Message.Create(CType(Foreplay, NativeWindow).Handle, &H202, IntPtr.Zero, IntPtr.Zero)})
-        Assert.False(Settings.ForeplayActive)
+        XDoTool("mousemove 5 5 click 1")
+        Assert.True(WaitFor(Function() Not Settings.ForeplayActive, 10))
+        Assert.True(WaitFor(Function() ScreenColor(5, 5) <> Color.Red.ToArgb, 10), "the overlay is gone")
     End Sub
 
 End Class

@@ -1,11 +1,16 @@
 /* Stand-in for the Windows DLLs the program declares (user32, kernel32, shell32, uxtheme, gdi32, HHCtrl.ocx),
  * for running under Mono on Linux. Built by Carbon.vbproj into bin/libwin32stub.so and mapped by the dllmaps in
  * Evrevo.exe.config (002_Evrevo/src/App.config), Carbon.dll.config and EvrevoControls.dll.config.
- * SendMessage hands the message to the program's own window through Mono's WinForms dispatch; window and class
- * longs are stored and read back; the rest answers as Windows does with no theme, no shell and no help. */
+ * SendMessage hands the message to the program's own window through Mono's WinForms dispatch; hotkeys are keys
+ * grabbed on the X display, whose presses come to the window as WM_HOTKEY; SetWindowPos shows, hides and raises
+ * the window on Mono's X display; window and class longs are stored and read back; the rest answers as Windows
+ * does with no theme, no shell and no help. */
 #include <stdint.h>
 #include <stdlib.h>
 #include <time.h>
+#include <pthread.h>
+#include <X11/Xlib.h>
+#include <X11/keysym.h>
 #include <mono/jit/jit.h>
 #include <mono/metadata/assembly.h>
 #include <mono/metadata/object.h>
@@ -76,10 +81,174 @@ int SetWindowLongA(int hwnd, int nIndex, int dwNewLong) { return store(0, hwnd, 
 int GetClassLongA(int hwnd, int nIndex) { return find(1, hwnd, nIndex)->value; }
 int SetClassLongA(int hwnd, int nIndex, int dwNewLong) { return store(1, hwnd, nIndex, dwNewLong); }
 
+/* user32: hotkeys. Each is a key grabbed, with its modifiers, on the root window of a connection of its own to
+ * the X display. A thread reads that connection and on a press posts WM_HOTKEY (id, modifiers | key << 16) to
+ * the window as Mono's driver posts a message: a ClientMessage of its atom _SWF_PostMessageAtom, whose data are
+ * the window, message, wParam and lParam, which the driver's message loop hands to the window's WndProc. */
+#define WM_HOTKEY 0x312
+struct hotkey { int hwnd, id, fsModifiers, vk; unsigned int mods; KeyCode code; struct hotkey *next; };
+static struct hotkey *hotkeys;
+static Display *keys;
+static Atom post_message;
+static pthread_mutex_t keys_lock = PTHREAD_MUTEX_INITIALIZER;
+
+/* Caps Lock and Num Lock don't change a hotkey, so each is grabbed with and without them. */
+static const unsigned int lock_masks[] = { 0, LockMask, Mod2Mask, LockMask | Mod2Mask };
+
+static KeySym keysym(int vk) {
+    if (vk >= 'A' && vk <= 'Z') return XK_a + vk - 'A';
+    if (vk >= '0' && vk <= '9') return XK_0 + vk - '0';
+    if (vk >= 0x60 && vk <= 0x69) return XK_KP_0 + vk - 0x60;
+    if (vk >= 0x70 && vk <= 0x87) return XK_F1 + vk - 0x70;
+    switch (vk) {
+    case 0x08: return XK_BackSpace;
+    case 0x09: return XK_Tab;
+    case 0x0D: return XK_Return;
+    case 0x13: return XK_Pause;
+    case 0x1B: return XK_Escape;
+    case 0x20: return XK_space;
+    case 0x21: return XK_Prior;
+    case 0x22: return XK_Next;
+    case 0x23: return XK_End;
+    case 0x24: return XK_Home;
+    case 0x25: return XK_Left;
+    case 0x26: return XK_Up;
+    case 0x27: return XK_Right;
+    case 0x28: return XK_Down;
+    case 0x2C: return XK_Print;
+    case 0x2D: return XK_Insert;
+    case 0x2E: return XK_Delete;
+    case 0x6A: return XK_KP_Multiply;
+    case 0x6B: return XK_KP_Add;
+    case 0x6D: return XK_KP_Subtract;
+    case 0x6E: return XK_KP_Decimal;
+    case 0x6F: return XK_KP_Divide;
+    }
+    return NoSymbol;
+}
+
+static void *read_keys(void *unused) {
+    XEvent e;
+    for (;;) {
+        XNextEvent(keys, &e);
+        if (e.type != KeyPress) continue;
+        struct hotkey h = { 0 };
+        pthread_mutex_lock(&keys_lock);
+        for (struct hotkey *k = hotkeys; k; k = k->next)
+            if (k->code == e.xkey.keycode && k->mods == (e.xkey.state & (ShiftMask | ControlMask | Mod1Mask | Mod4Mask))) h = *k;
+        pthread_mutex_unlock(&keys_lock);
+        if (!h.code) continue;
+        XEvent m = { 0 };
+        m.xclient.type = ClientMessage;
+        m.xclient.window = h.hwnd;
+        m.xclient.message_type = post_message;
+        m.xclient.format = 32;
+        m.xclient.data.l[0] = h.hwnd;
+        m.xclient.data.l[1] = WM_HOTKEY;
+        m.xclient.data.l[2] = h.id;
+        m.xclient.data.l[3] = h.fsModifiers | h.vk << 16;
+        XSendEvent(keys, h.hwnd, False, NoEventMask, &m);
+        XFlush(keys);
+    }
+    return NULL;
+}
+
+static void grab(struct hotkey *k, int on) {
+    for (int i = 0; i < 4; i++)
+        if (on) XGrabKey(keys, k->code, k->mods | lock_masks[i], DefaultRootWindow(keys), False, GrabModeAsync, GrabModeAsync);
+        else XUngrabKey(keys, k->code, k->mods | lock_masks[i], DefaultRootWindow(keys));
+    XFlush(keys);
+}
+
+int RegisterHotKey(int hwnd, int id, int fsModifiers, int vk) {
+    pthread_t reader;
+    pthread_mutex_lock(&keys_lock);
+    if (!keys && (keys = XOpenDisplay(NULL))) {
+        post_message = XInternAtom(keys, "_SWF_PostMessageAtom", False);
+        pthread_create(&reader, NULL, read_keys, NULL);
+    }
+    KeyCode code = keys ? XKeysymToKeycode(keys, keysym(vk)) : 0;
+    if (code) {
+        struct hotkey *k = calloc(1, sizeof *k);
+        k->hwnd = hwnd; k->id = id; k->fsModifiers = fsModifiers; k->vk = vk; k->code = code;
+        k->mods = (fsModifiers & 1 ? Mod1Mask : 0) | (fsModifiers & 2 ? ControlMask : 0) | (fsModifiers & 4 ? ShiftMask : 0) | (fsModifiers & 8 ? Mod4Mask : 0);
+        k->next = hotkeys;
+        hotkeys = k;
+        grab(k, 1);
+    }
+    pthread_mutex_unlock(&keys_lock);
+    return code != 0;
+}
+
+int UnregisterHotKey(int hwnd, int id) {
+    int found = 0;
+    pthread_mutex_lock(&keys_lock);
+    for (struct hotkey **p = &hotkeys; *p;) {
+        struct hotkey *k = *p;
+        if (k->hwnd != hwnd || k->id != id) { p = &k->next; continue; }
+        grab(k, 0);
+        *p = k->next;
+        free(k);
+        found = 1;
+    }
+    pthread_mutex_unlock(&keys_lock);
+    return found;
+}
+
+/* user32: SetWindowPos maps (SWP_SHOWWINDOW; raised for HWND_TOPMOST), unmaps (SWP_HIDEWINDOW) or raises the
+ * window on Mono's own X display, and keeps Mono's record of it (Hwnd.mapped, .visible) as Mono's driver does.
+ * Its callers' windows are NativeWindows, not controls': the driver's SetVisible takes only a control's, and its
+ * handling of a move or restack (ConfigureNotify) throws for any other, so the window stops asking for those. */
+#define SWP_NOZORDER 0x4
+#define SWP_SHOWWINDOW 0x40
+#define SWP_HIDEWINDOW 0x80
+
+static Window window(MonoClass *k, MonoObject *o, const char *name) {
+    intptr_t value = 0;
+    mono_field_get_value(o, mono_class_get_field_from_name(k, name), &value);
+    return (Window)value;
+}
+
+static void place(int hwnd, int top, int flags) {
+    MonoAssemblyName *n = mono_assembly_name_new("System.Windows.Forms");
+    MonoAssembly *a = mono_assembly_loaded(n);
+    mono_assembly_name_free(n);
+    if (!a) return;
+    MonoImage *image = mono_assembly_get_image(a);
+    MonoClass *x11 = mono_class_from_name(image, "System.Windows.Forms", "XplatUIX11");
+    MonoClass *hwnd_class = mono_class_from_name(image, "System.Windows.Forms", "Hwnd");
+    Display *display = NULL;
+    mono_field_static_get_value(mono_class_vtable(mono_domain_get(), x11), mono_class_get_field_from_name(x11, "DisplayHandle"), &display);
+    intptr_t handle = (unsigned int)hwnd;
+    void *args[1] = { &handle };
+    MonoObject *h = mono_runtime_invoke(mono_class_get_method_from_name(hwnd_class, "ObjectFromHandle", 1), NULL, args, NULL);
+    if (!display || !h) return;
+    Window whole = window(hwnd_class, h, "whole_window"), client = window(hwnd_class, h, "client_window");
+    XWindowAttributes attributes;
+    XGetWindowAttributes(display, whole, &attributes);
+    XSelectInput(display, whole, attributes.your_event_mask & ~StructureNotifyMask);
+    MonoBoolean shown = (flags & SWP_SHOWWINDOW) != 0;
+    if (flags & (SWP_SHOWWINDOW | SWP_HIDEWINDOW)) {
+        mono_field_set_value(h, mono_class_get_field_from_name(hwnd_class, "mapped"), &shown);
+        mono_field_set_value(h, mono_class_get_field_from_name(hwnd_class, "visible"), &shown);
+    }
+    if (flags & SWP_SHOWWINDOW) {
+        XMapWindow(display, client);
+        XMapWindow(display, whole);
+    }
+    if (flags & SWP_HIDEWINDOW) XUnmapWindow(display, whole);
+    if (top == -1 && !(flags & SWP_NOZORDER)) XRaiseWindow(display, whole);
+    XFlush(display);
+}
+
+int SetWindowPos(int hwnd, int hWndInsertAfter, int x, int y, int cx, int cy, int uFlags) {
+    void *stackdata, *cookie = mono_threads_enter_gc_unsafe_region(&stackdata);
+    place(hwnd, hWndInsertAfter, uFlags);
+    mono_threads_exit_gc_unsafe_region(cookie, &stackdata);
+    return 1;
+}
+
 /* user32: the rest */
-int RegisterHotKey(int hwnd, int id, int fsModifiers, int vk) { return 1; }
-int UnregisterHotKey(int hwnd, int id) { return 1; }
-int SetWindowPos(intptr_t hwnd, intptr_t hWndInsertAfter, int x, int y, int cx, int cy, int uFlags) { return 1; }
 int SetLayeredWindowAttributes(int hwnd, unsigned char crKey, unsigned char bAlpha, int dwFlags) { return 1; }
 int GetClientRect(intptr_t hwnd, void *lpRect) { return 0; }
 int LoadCursorA(int hInstance, int lpCursorName) { return 0; }
