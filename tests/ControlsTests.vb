@@ -74,4 +74,22 @@ Public Class ControlsTests
         Assert.Equal("", NameBox.Text)
     End Sub
 
+    <Fact>
+    Public Sub TextBoxScrollsToItsEndWhileAnotherWidgetRuns()
+        OpenTestWidget("Example")
+        Dim Box As TextBox = NameBox
+        ' A scroll that waits for ever never ends the call; the time limit fails the test instead.
+        Dim Scrolled As IAsyncResult = Box.BeginInvoke(Sub()
+                                                           Box.Text = New String("W"c, 80)
+                                                           For i As Integer = 1 To 10
+                                                               Box.SelectionStart = 0
+                                                               Box.ScrollToCaret()
+                                                               Box.SelectionStart = Box.TextLength
+                                                               Box.ScrollToCaret()
+                                                           Next
+                                                       End Sub)
+        Assert.True(Scrolled.AsyncWaitHandle.WaitOne(10000), "the text box scrolled")
+        Box.EndInvoke(Scrolled)
+    End Sub
+
 End Class

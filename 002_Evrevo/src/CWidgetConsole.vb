@@ -16,17 +16,8 @@ Public Class CWidgetConsole
         ' The enum name is read as an HTML color name, so every member must be a valid color name.
         Dim PriorityColor As Color = ColorTranslator.FromHtml(Priority.ToString)
         ' Handed to the debug console's own thread: the widget's thread may not touch its window.
-        DebugConsole.BeginInvoke(New Action(Of Integer, String, Color)(AddressOf AddLine), TabIndex, Text, PriorityColor)
+        DebugConsole.BeginInvoke(New Action(Of Integer, String, Color)(AddressOf DebugConsole.AddLine), TabIndex, Text, PriorityColor)
 
-    End Sub
-
-    ''' <summary>
-    ''' A line scrolls the tab, so it is added under XlibLock.
-    ''' </summary>
-    Private Shared Sub AddLine(ByVal TabIndex As Integer, ByVal Text As String, ByVal Color As Color)
-        SyncLock XlibLock()
-            DebugConsole.AddLine(TabIndex, Text, Color)
-        End SyncLock
     End Sub
 
     Public Sub Show()

@@ -1256,8 +1256,7 @@ Partial Public Class frmSettings
 
         prefFont.Font = btn.DialogFont
 
-        ' Shown from the main form's thread: Mono often never shows it from a widget's thread.
-        Dim drRetVal As DialogResult = StartupForm.Invoke(New Func(Of FontDialog, DialogResult)(AddressOf ShowFontDialog), prefFont)
+        Dim drRetVal As DialogResult = prefFont.ShowDialog()
 
         If drRetVal = DialogResult.OK Then
             btn.DialogFont = prefFont.Font
@@ -1279,15 +1278,6 @@ Partial Public Class frmSettings
         End If
 
     End Sub
-
-    ''' <summary>
-    ''' Its list scrolls to the font it starts on, so the dialog runs under XlibLock.
-    ''' </summary>
-    Private Function ShowFontDialog(ByVal Dialog As FontDialog) As DialogResult
-        SyncLock XlibLock()
-            Return Dialog.ShowDialog()
-        End SyncLock
-    End Function
 
     Private Sub ColorButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
 

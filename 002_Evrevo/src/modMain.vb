@@ -53,6 +53,7 @@ Public Module modMain
     ''' </summary>
     Public Sub Start(ByVal szSettingsFile As String)
 
+        HoldXlibLockWhileScrolling()
         LoadSettings(szSettingsFile)
 
         StartupForm = New frmMain
@@ -156,14 +157,32 @@ Public Module modMain
     End Sub
 
     ''' <summary>
-    ''' A text box or list that scrolls makes Mono's X11 driver wait for an event of the X server
-    ''' that the message loop of any other widget's thread can take first, and then it waits for
-    ''' ever. Code that scrolls one holds this lock, which the driver takes to read those events;
-    ''' elsewhere it is an object of its own.
+    ''' A text box, list or console that scrolls makes Mono's X11 driver wait for an event of the X
+    ''' server that the message loop of any other widget's thread can take first, and then it waits
+    ''' for ever. The driver's ScrollWindow is patched (Lib.Harmony) to run holding XlibLock, the lock
+    ''' the driver takes to read those events; with any other driver nothing is patched.
     ''' </summary>
-    Public Function XlibLock() As Object
+    Private Sub HoldXlibLockWhileScrolling()
         Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        If Driver Is Nothing Then Return New Object
+        If Driver Is Nothing Then Return
+        Dim ScrollWindow As Reflection.MethodInfo = Driver.GetMethod("ScrollWindow", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(IntPtr), GetType(Rectangle), GetType(Integer), GetType(Integer), GetType(Boolean)}, Nothing)
+        Dim Harmony As New HarmonyLib.Harmony("Evrevo")
+        Harmony.Patch(ScrollWindow, prefix:=New HarmonyLib.HarmonyMethod(GetType(modMain), "EnterXlibLock"), finalizer:=New HarmonyLib.HarmonyMethod(GetType(modMain), "LeaveXlibLock"))
+    End Sub
+
+    Private Sub EnterXlibLock()
+        Threading.Monitor.Enter(XlibLock())
+    End Sub
+
+    Private Sub LeaveXlibLock()
+        Threading.Monitor.Exit(XlibLock())
+    End Sub
+
+    ''' <summary>
+    ''' The driver makes its lock when it starts, which is after the patch: so it is read on each call.
+    ''' </summary>
+    Private Function XlibLock() As Object
+        Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
         Return Driver.GetField("XlibLock", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
     End Function
 
