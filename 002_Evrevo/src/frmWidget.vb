@@ -316,6 +316,21 @@ Public Class frmWidget
     End Sub
 
     ''' <summary>
+    ''' A script shows its CControls form before the widget's window shows, when a window manager
+    ''' can't take that window as the form's owner yet. Under Mono the form is given its owner again
+    ''' once the widget has shown, so the manager keeps it above the widget and in its layer, as
+    ''' Windows keeps an owned window.
+    ''' </summary>
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
+        If Visible AndAlso Driver IsNot Nothing AndAlso _Controls IsNot Nothing AndAlso _Controls.IsHandleCreated Then
+            Dim SetOwner As Reflection.MethodInfo = Driver.GetMethod("SetOwner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+            BeginInvoke(New MethodInvoker(Sub() SetOwner.Invoke(Nothing, New Object() {_Controls.Handle, Handle})))
+        End If
+        MyBase.OnVisibleChanged(e)
+    End Sub
+
+    ''' <summary>
     ''' The CControls form stays on the widget as it moves.
     ''' </summary>
     Protected Overrides Sub OnLocationChanged(ByVal e As EventArgs)

@@ -10,6 +10,8 @@
 #include <time.h>
 #include <pthread.h>
 #include <X11/Xlib.h>
+#include <X11/Xatom.h>
+#include <X11/Xutil.h>
 #include <X11/keysym.h>
 #include <mono/jit/jit.h>
 #include <mono/metadata/assembly.h>
@@ -195,10 +197,11 @@ int UnregisterHotKey(int hwnd, int id) {
     return found;
 }
 
-/* user32: SetWindowPos maps (SWP_SHOWWINDOW; raised for HWND_TOPMOST), unmaps (SWP_HIDEWINDOW) or raises the
- * window on Mono's own X display, and keeps Mono's record of it (Hwnd.mapped, .visible) as Mono's driver does.
- * Its callers' windows are NativeWindows, not controls': the driver's SetVisible takes only a control's, and its
- * handling of a move or restack (ConfigureNotify) throws for any other, so the window stops asking for those. */
+/* user32: SetWindowPos maps (SWP_SHOWWINDOW; raised and handed to the window manager for HWND_TOPMOST), unmaps
+ * (SWP_HIDEWINDOW) or raises the window on Mono's own X display, and keeps Mono's record of it (Hwnd.mapped,
+ * .visible) as Mono's driver does. Its callers' windows are NativeWindows, not controls': the driver's SetVisible
+ * takes only a control's, and its handling of a move or restack (ConfigureNotify) throws for any other, so the
+ * window stops asking for those. */
 #define SWP_NOZORDER 0x4
 #define SWP_SHOWWINDOW 0x40
 #define SWP_HIDEWINDOW 0x80
@@ -207,6 +210,21 @@ static Window window(MonoClass *k, MonoObject *o, const char *name) {
     intptr_t value = 0;
     mono_field_get_value(o, mono_class_get_field_from_name(k, name), &value);
     return (Window)value;
+}
+
+/* Mono makes the window override-redirect, stacked over every window, so no window made topmost after it could come
+ * above it. Shown as HWND_TOPMOST it goes to the window manager instead, as a topmost window with no frame that takes
+ * no keyboard focus; with no window manager it maps over the screen as before. */
+static void topmost(Display *display, Window w) {
+    XSetWindowAttributes attributes = { .override_redirect = False };
+    XChangeWindowAttributes(display, w, CWOverrideRedirect, &attributes);
+    Atom above = XInternAtom(display, "_NET_WM_STATE_ABOVE", False);
+    XChangeProperty(display, w, XInternAtom(display, "_NET_WM_STATE", False), XA_ATOM, 32, PropModeReplace, (unsigned char *)&above, 1);
+    long motif[5] = { 2, 0, 0, 0, 0 }; /* flags: decorations; decorations: none */
+    Atom motif_hints = XInternAtom(display, "_MOTIF_WM_HINTS", False);
+    XChangeProperty(display, w, motif_hints, motif_hints, 32, PropModeReplace, (unsigned char *)motif, 5);
+    XWMHints hints = { .flags = InputHint, .input = False };
+    XSetWMHints(display, w, &hints);
 }
 
 static void place(int hwnd, int top, int flags) {
@@ -233,6 +251,7 @@ static void place(int hwnd, int top, int flags) {
         mono_field_set_value(h, mono_class_get_field_from_name(hwnd_class, "visible"), &shown);
     }
     if (flags & SWP_SHOWWINDOW) {
+        if (top == -1) topmost(display, whole);
         XMapWindow(display, client);
         XMapWindow(display, whole);
     }
