@@ -170,21 +170,16 @@ Public Module modMain
         Harmony.Patch(ScrollWindow, prefix:=New HarmonyLib.HarmonyMethod(GetType(modMain), "EnterXlibLock"), finalizer:=New HarmonyLib.HarmonyMethod(GetType(modMain), "LeaveXlibLock"))
     End Sub
 
-    Private Sub EnterXlibLock()
-        Threading.Monitor.Enter(XlibLock())
-    End Sub
-
-    Private Sub LeaveXlibLock()
-        Threading.Monitor.Exit(XlibLock())
-    End Sub
-
     ''' <summary>
-    ''' The driver makes its lock when it starts, which is after the patch: so it is read on each call.
+    ''' Harmony hands in the driver's static field XlibLock by the parameter's name.
     ''' </summary>
-    Private Function XlibLock() As Object
-        Dim Driver As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Return Driver.GetField("XlibLock", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-    End Function
+    Private Sub EnterXlibLock(ByVal ___XlibLock As Object)
+        Threading.Monitor.Enter(___XlibLock)
+    End Sub
+
+    Private Sub LeaveXlibLock(ByVal ___XlibLock As Object)
+        Threading.Monitor.Exit(___XlibLock)
+    End Sub
 
     ''' <summary>
     ''' Drop shadows everywhere but on Windows 2000, as Carbon's dialogs do.
