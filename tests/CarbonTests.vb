@@ -79,4 +79,20 @@ Public Class CarbonTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DialogsRunTheirPaintHandlers()
+        For Each custom As Boolean In {False, True}
+            Using plain As New DialogBase(), box As New Carbon.MessageBox(DialogBase.MessageStyle.Ok, "Message", "Title", "")
+                plain.PaintCustom = custom
+                For Each dlg As Form In {plain, box}
+                    Dim painted As Boolean = False
+                    AddHandler dlg.Paint, Sub(sender As Object, e As PaintEventArgs) painted = True
+                    dlg.Show()
+                    dlg.Refresh()
+                    Assert.True(painted, dlg.GetType().Name & " with PaintCustom " & custom)
+                Next
+            End Using
+        Next
+    End Sub
+
 End Class

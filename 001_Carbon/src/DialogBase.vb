@@ -65,8 +65,8 @@ Public Class DialogBase
     End Property
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-        ' When PaintCustom is False this returns without calling MyBase.OnPaint.
-        If Not _PaintCustom Then Return
+        ' When PaintCustom is False only MyBase.OnPaint runs, so the Paint handlers still draw.
+        If Not _PaintCustom Then MyBase.OnPaint(e) : Return
         PaintBackground(e.Graphics)
         PaintHeader(e.Graphics)
         ' The panel keeps a 10 pixel margin left and right and leaves 67 pixels for the header and
@@ -81,6 +81,8 @@ Public Class DialogBase
         _HeaderTextBrush.Dispose() : _HeaderTextBrush = Nothing
         _HeaderFont.Dispose() : _HeaderFont = Nothing
 
+        ' The Paint handlers run last, so they draw over the custom background.
+        MyBase.OnPaint(e)
     End Sub
 
 

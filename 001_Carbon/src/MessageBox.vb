@@ -141,6 +141,9 @@ Public Class MessageBox
         e.Graphics.DrawString("Control + C to Copy Dialog Text", Me.Font, sb, 16, cmdOK.Top + 5)
         sb.Dispose()
         sb = Nothing
+
+        ' The Paint handlers run last, so they draw over the dialog.
+        MyBase.OnPaint(e)
     End Sub
 
     Private Sub frmMsg_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown

@@ -96,6 +96,8 @@ Public Class frmConfigure
         sb.Dispose()
         sb = Nothing
 
+        ' The Paint handlers run last, so they draw over the dialog.
+        MyBase.OnPaint(e)
     End Sub
 
 
