@@ -80,6 +80,18 @@ Public Class CarbonTests
     End Sub
 
     <Fact>
+    Public Sub SliderReportsFractionWhenXIsSet()
+        Using slider As New CarbonSlider()
+            slider.Width = 109
+            Dim reported As Single = -1
+            AddHandler slider.ValueChanged, Sub(v As Single) reported = v
+            ' The tip at 54 puts the arrow at 50 of the 100 usable pixels.
+            slider.X = 54
+            Assert.Equal(0.5F, reported)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DialogsRunTheirPaintHandlers()
         For Each custom As Boolean In {False, True}
             Using plain As New DialogBase(), box As New Carbon.MessageBox(DialogBase.MessageStyle.Ok, "Message", "Title", "")

@@ -71,7 +71,7 @@ Public Class CarbonSlider
     Private Sub SliderArrow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Click
         _ArrowLeft = PointToClient(New Point(Control.MousePosition.X, Control.MousePosition.Y)).X
         _ArrowLeft = _ArrowLeft - 4
-        If Control.MousePosition.X < 4 Then _ArrowLeft = 0
+        If _ArrowLeft < 0 Then _ArrowLeft = 0
         If _ArrowLeft > Me.Width - 9 Then _ArrowLeft = Me.Width - 9
         Me.Invalidate()
 
@@ -126,7 +126,7 @@ Public Class CarbonSlider
             Me.Invalidate()
 
             'Raise event
-            RaiseEvent ValueChanged(Value)
+            RaiseEvent ValueChanged(Me.Value)
 
         End Set
     End Property
