@@ -25,6 +25,7 @@ Public Class ColorButton
         _ColorPanel.Height = Me.Height - 8
         _ColorPanel.Width = _ColorPanel.Height
         _ColorPanel.Location = New Point(5, 4)
+        _ColorPanel.BackColor = _DialogColor
         Me.Controls.Add(_ColorPanel)
     End Sub
 
