@@ -138,8 +138,8 @@ Public Class DebugTab
             _Exec.ScrollBars = ScrollBars.Vertical
             _Exec.Visible = False
             _Exec.Size = New Size(_TextArea.Width - 70, 150)
-            ' Here the right edge of the Exec editor is set 5 pixels in from the client's right
-            ' edge. Resize later places the editor by _ExecSmall instead.
+            ' The right edge of the Exec editor is set 5 pixels in from the client's right edge,
+            ' here and again on each Resize.
             _Exec.Location = New Point(Me.ClientSize.Width - 5 - _Exec.Width, Me.ClientSize.Height - _Exec.Height)
             _Exec.Font = New Font("Courier New", _Exec.Font.Size)
 
@@ -224,7 +224,7 @@ Public Class DebugTab
 
             _ExecSmall.Location = New Point(250, Me.ClientSize.Height - _ExecSmall.Height - 4)
             picExec.Location = New Point(_ExecSmall.Left + _ExecSmall.Width + 5, _ExecSmall.Top - 4)
-            _Exec.Location = New Point(_ExecSmall.Left - 1, Me.ClientSize.Height - _Exec.Height - 4)
+            _Exec.Location = New Point(Me.ClientSize.Width - 5 - _Exec.Width, Me.ClientSize.Height - _Exec.Height - 4)
         End If
     End Sub
 
@@ -740,12 +740,10 @@ Public Class DebugTab
         If d.ShowDialog = DialogResult.OK Then
 
             Try
-                Dim objReader As System.IO.StreamWriter
-
-                objReader = New System.IO.StreamWriter(d.FileName)
-                objReader.Write(_TextArea.Text)
-                objReader.Close()
-                objReader = Nothing
+                Using objReader As New System.IO.StreamWriter(d.FileName)
+                    objReader.Write(_TextArea.Text)
+                    objReader.Close()
+                End Using
             Catch ex As Exception
                 MsgBox("There was an error saving the debug buffer to file.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Evrevo Debug Console")
             End Try
