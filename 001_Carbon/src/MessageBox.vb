@@ -356,7 +356,10 @@ Public Class MessageBox
         message.Append("version of Evrevo is available!")
         message.Append(vbCrLf)
         message.Append(vbCrLf)
-        message.Append("Beta Version ")
+        If Beta Then
+            message.Append("Beta ")
+        End If
+        message.Append("Version ")
         message.Append(ver)
         message.Append(vbCrLf)
         message.Append(vbCrLf)
