@@ -94,6 +94,11 @@ Public Class DialogBase
         _PanelPen = New Pen(System.Drawing.ColorTranslator.FromHtml("#999999"))
     End Sub
 
+    Private Sub DialogBase_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If _PanelBrush IsNot Nothing Then _PanelBrush.Dispose()
+        If _PanelPen IsNot Nothing Then _PanelPen.Dispose()
+    End Sub
+
     ''' <summary>
     ''' The parameters are Object so they can be optional. When given, StartColor must be a Color
     ''' and r a Rectangle.
