@@ -228,11 +228,12 @@ Partial Public Class CarbonColorDialog
         Me._ChangeS = True
         Me._ChangeL = True
 
-        ' The base colour keeps the hue and value of the starting colour but uses full saturation
-        ' (255).
+        ' The base colour keeps the hue of the starting colour but uses full saturation and full
+        ' value (255), as the hue slider makes it.
         Dim RGB As New ColorConverter.RGB(_SetColor.R, _SetColor.G, _SetColor.B)
         Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
         HSV.Saturation = 255
+        HSV.Value = 255
 
         Me.ColorBar_ColorSelected(_SetColor, ColorConverter.HSVtoColor(HSV), cbColor.GetBrightColor(_SetColor))
 
