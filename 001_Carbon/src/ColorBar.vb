@@ -41,7 +41,7 @@ Public Class ColorBar
 
         ' The shaded image is drawn at (2,2) to sit inside the border painted in OnPaint, so image
         ' pixels line up with client coordinates.
-        Dim Bmp As New Bitmap(_Base.Width, _Base.Height, Imaging.PixelFormat.Format32bppArgb)
+        Dim Bmp As New Bitmap(_Base.Width + 2, _Base.Height + 2, Imaging.PixelFormat.Format32bppArgb)
         G = Graphics.FromImage(Bmp)
         G.DrawImage(_Base, 2, 2, _Base.Width, _Base.Height)
 
@@ -57,7 +57,7 @@ Public Class ColorBar
         Dim SBrush As New SolidBrush(Color.White)
         ' _Alpha holds the same shading over plain white, giving a brightness value per pixel that
         ' does not depend on hue.
-        _Alpha = New Bitmap(_Base.Width, _Base.Height, Imaging.PixelFormat.Format32bppArgb)
+        _Alpha = New Bitmap(_Base.Width + 2, _Base.Height + 2, Imaging.PixelFormat.Format32bppArgb)
         G = Graphics.FromImage(_Alpha)
 
         ' White goes down first so the transparent middle of the blend shows white rather than
@@ -147,11 +147,12 @@ Public Class ColorBar
             'Want to paint with it
             If e.Button = MouseButtons.Left Then
                 Dim Map As New Bitmap(Image)
-                ' The hit test allows points up to 202x19 but the bitmaps are 199x16, so GetPixel
-                ' throws there and the catch drops that pick without an event.
+                ' The hit test allows points up to 202x19 but the bitmaps are 201x18 (the hue map
+                ' 199x16, shown from 2,2), so GetPixel throws there and the catch drops that pick
+                ' without an event.
                 Try
                     Dim C As Color = Map.GetPixel(e.X, e.Y)
-                    Dim BaseColor As Color = _Base.GetPixel(e.X, e.Y)
+                    Dim BaseColor As Color = _Base.GetPixel(e.X - 2, e.Y - 2)
                     Dim Bright As Color = _Alpha.GetPixel(e.X, e.Y)
 
                     If C.Equals(Color.Transparent) = False And _
@@ -182,7 +183,7 @@ Public Class ColorBar
             Dim Map As New Bitmap(Image)
             Try
                 Dim C As Color = Map.GetPixel(P.X, P.Y)
-                Dim BaseColor As Color = _Base.GetPixel(P.X, P.Y)
+                Dim BaseColor As Color = _Base.GetPixel(P.X - 2, P.Y - 2)
                 Dim Bright As Color = _Alpha.GetPixel(P.X, P.Y)
 
                 If C.Equals(Color.Transparent) = False And _
@@ -241,7 +242,7 @@ Public Class ColorBar
     End Sub
 
     ''' <summary>
-    ''' Linear scan for the first pixel exactly equal to ActualColor, up to 199x16 GetPixel calls.
+    ''' Linear scan for the first pixel exactly equal to ActualColor, up to 201x18 GetPixel calls.
     ''' Returns that pixel's brightness from _Alpha, or an empty Color if none matches. Image must
     ''' be a Bitmap.
     ''' </summary>
