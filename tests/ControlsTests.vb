@@ -1,9 +1,12 @@
+Imports System.IO
 Imports System.Reflection
 Imports Evrevo
+Imports Evrevo_Controls
 
 ''' <summary>
 ''' EvrevoControls from a widget's script: the shipped Controls widget, with a CControls text box (txtName) and
-''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22).
+''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22); and CControls' form on
+''' its own.
 ''' </summary>
 Public Class ControlsTests
 
@@ -90,6 +93,45 @@ Public Class ControlsTests
                                                        End Sub)
         Assert.True(Scrolled.AsyncWaitHandle.WaitOne(10000), "the text box scrolled")
         Box.EndInvoke(Scrolled)
+    End Sub
+
+    <Fact>
+    Public Sub StyleSetOnInheritedFontLeavesTheFormsFontWhole()
+        Dim Form As CControls = _Widget.OwnedForms(0)
+        Form.Invoke(Sub()
+                        Form.AddControl(KControlType.TEXT, "txtBold").Bold = True
+                        Form.AddControl(KControlType.TEXT, "txtItalic").Italic = True
+                        Form.AddControl(KControlType.LABEL, "lblUnderline").Underline = True
+                        Form.AddControl(KControlType.CHECKBOX, "chkStrikeOut").StrikeOut = True
+                        For Each Name As String In {"txtBold", "txtItalic", "lblUnderline", "chkStrikeOut"}
+                            Form.RemoveControl(Name)
+                        Next
+                    End Sub)
+        ' The name box inherits the form's font: a disposed one has no height.
+        Assert.True(NameBox.Font.GetHeight() > 0)
+    End Sub
+
+    <Fact>
+    Public Sub EmptyBackColourOnTextBoxTakesTheFormsKeyColour()
+        Dim Form As CControls = _Widget.OwnedForms(0)
+        Form.Invoke(Sub()
+                        Form.AddControl(KControlType.TEXT, "txtClear").BackColor = ""
+                        Assert.Equal(Form.TransparencyKey, Form.Controls("txtClear").BackColor)
+                        Form.RemoveControl("txtClear")
+                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FormMadeWithoutOwnerShows()
+        ' Mono hands an exception of the form's Load or VisibleChanged to Application.ThreadException.
+        Dim Thrown As Exception = Nothing
+        Dim Catcher As New Threading.ThreadExceptionEventHandler(Sub(o, e) Thrown = e.Exception)
+        AddHandler Application.ThreadException, Catcher
+        Using Form As New CControls
+            Form.Show()
+        End Using
+        RemoveHandler Application.ThreadException, Catcher
+        Assert.Null(Thrown)
     End Sub
 
 End Class

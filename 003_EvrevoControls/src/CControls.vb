@@ -76,9 +76,14 @@ Public Class EvrevoControl
     End Get
     Set(ByVal Value As String)
       ' An empty string keeps the current RGB and sets alpha to 0. For example, #336699 becomes
-      ' alpha 0 with the same 33/66/99 channels.
+      ' alpha 0 with the same 33/66/99 channels. A text box or drop-down takes no transparent
+      ' colour, so it takes its form's key colour instead, which the form shows through.
       If Value = String.Empty Then
-        _Control.BackColor = Color.FromArgb(0, _Control.BackColor)
+        If _Type = KControlType.TEXT Or _Type = KControlType.DROPDOWN Then
+          _Control.BackColor = _Control.FindForm().TransparencyKey
+        Else
+          _Control.BackColor = Color.FromArgb(0, _Control.BackColor)
+        End If
         Exit Property
       End If
       Try
@@ -155,8 +160,9 @@ Public Class EvrevoControl
         _Control.Font = New Font(font, font.Style And Not FontStyle.Bold)
       End If
       ' Runs after the control already holds the new font, so the disposed font is no longer the
-      ' one the control uses.
-      font.Dispose()
+      ' one the control uses. A font it inherited (its form's, or the default one off the form) is
+      ' still the form's and the other controls', so only a font of its own is disposed.
+      If Not font Is If(_Control.Parent Is Nothing, Control.DefaultFont, _Control.Parent.Font) Then font.Dispose()
       font = Nothing
     End Set
   End Property
@@ -171,7 +177,7 @@ Public Class EvrevoControl
       Else
         _Control.Font = New Font(font, font.Style And Not FontStyle.Italic)
       End If
-      font.Dispose()
+      If Not font Is If(_Control.Parent Is Nothing, Control.DefaultFont, _Control.Parent.Font) Then font.Dispose()
       font = Nothing
     End Set
   End Property
@@ -186,7 +192,7 @@ Public Class EvrevoControl
       Else
         _Control.Font = New Font(font, font.Style And Not FontStyle.Underline)
       End If
-      font.Dispose()
+      If Not font Is If(_Control.Parent Is Nothing, Control.DefaultFont, _Control.Parent.Font) Then font.Dispose()
       font = Nothing
     End Set
   End Property
@@ -201,7 +207,7 @@ Public Class EvrevoControl
       Else
         _Control.Font = New Font(font, font.Style And Not FontStyle.Strikeout)
       End If
-      font.Dispose()
+      If Not font Is If(_Control.Parent Is Nothing, Control.DefaultFont, _Control.Parent.Font) Then font.Dispose()
       font = Nothing
     End Set
   End Property
@@ -321,7 +327,8 @@ Public Class CControls
 
 #Region " CControls( Constructor ) "
   ''' <summary>
-  ''' _Owner stays Nothing here, yet OnLoad, VisibleChanged and ScriptMessage all read it.
+  ''' _Owner stays Nothing here, so OnLoad, VisibleChanged and ScriptMessage leave it alone: the
+  ''' form keeps its designer place and size, and its controls' events reach no script.
   ''' </summary>
   Public Sub New()
     MyBase.New()
@@ -456,7 +463,7 @@ Public Class CControls
   ''' </summary>
   Public Function ScriptMessage(ByVal szProc As String, _
                                 ByVal ParamArray Params As Object()) As Object
-    _Owner.ControlsMessage(szProc, Params)
+    If Not _Owner Is Nothing Then _Owner.ControlsMessage(szProc, Params)
   End Function
 #End Region
 
@@ -554,6 +561,7 @@ Public Class CControls
   ''' the owner.
   ''' </summary>
   Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+    If _Owner Is Nothing Then Exit Sub
     Me.Width = _Owner.width
     Me.Height = _Owner.height
     Me.Top = _Owner.top
@@ -565,7 +573,7 @@ Public Class CControls
 #Region " CControls_VisibleChanged( Move around with the widget ) "
   Private Sub CControls_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
     ' Brings the form back from its off-screen start each time it is shown.
-    If Visible Then Me.Top = _Owner.Top
+    If Visible AndAlso Not _Owner Is Nothing Then Me.Top = _Owner.Top
   End Sub
 #End Region
 
