@@ -5,8 +5,8 @@ Imports Evrevo_Controls
 
 ''' <summary>
 ''' EvrevoControls from a widget's script: the shipped Controls widget, with a CControls text box (txtName) and
-''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22); and CControls' form on
-''' its own.
+''' KapControls' white label "Hello!" at 8,52 and button at 140,50 (52x22); and KapControls and
+''' CControls' form on their own.
 ''' </summary>
 Public Class ControlsTests
 
@@ -132,6 +132,75 @@ Public Class ControlsTests
         End Using
         RemoveHandler Application.ThreadException, Catcher
         Assert.Null(Thrown)
+    End Sub
+
+    <Fact>
+    Public Sub KapControlsImageHiddenOrUnreadableLeavesNothingDrawn()
+        Dim Shot As New Bitmap(40, 40)
+        Dim File As String = Path.Combine(TestFolder, "red.png")
+        Using Red As New Bitmap(40, 40), g As Graphics = Graphics.FromImage(Red)
+            g.Clear(Color.Red)
+            Red.Save(File, Imaging.ImageFormat.Png)
+        End Using
+        Using Host As New Form
+            Dim Manager As New KapControls.KControlManager(Host, Shot)
+            Dim Pic As KapControls.Image = Manager.CreateControl("image", "imgPic")
+            Pic.Width = 40 : Pic.Height = 40 : Pic.Source = File
+            Manager.PaintControls()
+            Assert.Equal(Color.Red.ToArgb, Shot.GetPixel(20, 20).ToArgb)
+            Pic.Visible = False
+            Manager.PaintControls()
+            Assert.Equal(0, Shot.GetPixel(20, 20).ToArgb)
+            ' Uncached, a file that isn't there is read at each paint.
+            Pic.Visible = True : Pic.CacheImages = False : Pic.Source = File & ".gone"
+            Manager.PaintControls()
+            Assert.Equal(0, Shot.GetPixel(20, 20).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub KapControlsLabelKeepsBoldWhenItsFontIsNamed()
+        Dim Shot As New Bitmap(100, 60)
+        Dim Ink(1) As Integer
+        Using Host As New Form
+            Dim Manager As New KapControls.KControlManager(Host, Shot)
+            For i As Integer = 0 To 1
+                Dim Label As KapControls.Label = Manager.CreateControl("label", "lbl" & i)
+                Label.Y = i * 30 : Label.Width = 100 : Label.Height = 30
+                Label.Text = "Bold" : Label.Bold = True
+                If i = 1 Then Label.FontName = Label.FontName
+            Next
+            Manager.PaintControls()
+        End Using
+        For x As Integer = 0 To 99
+            For y As Integer = 0 To 59
+                Ink(y \ 30) += Shot.GetPixel(x, y).A
+            Next
+        Next
+        Assert.Equal(Ink(0), Ink(1))
+    End Sub
+
+    <Fact>
+    Public Sub KapControlsCircleHitAreaHitsItsMiddleOnly()
+        Dim Button As New KapControls.Button
+        Button.Width = 20 : Button.Height = 20
+        Button.HitAreaType = "Circle"
+        Assert.True(Button.HitTest(10, 10))
+        Assert.False(Button.HitTest(1, 1))
+    End Sub
+
+    <Fact>
+    Public Sub ConvolutionFiltersFilterWholeImageOfAnySize()
+        For Each Size As Size In {New Size(8, 6), New Size(80, 60)}
+            Dim Plain As New Bitmap(Size.Width, Size.Height)
+            Using g As Graphics = Graphics.FromImage(Plain)
+                g.Clear(Color.SteelBlue)
+            End Using
+            For Each Filtered As Bitmap In {KapControls.ConvolutionFilter.Smooth(Plain), KapControls.ConvolutionFilter.GaussianBlur(Plain)}
+                Assert.Equal(Size, Filtered.Size)
+                Assert.Equal(Color.SteelBlue.ToArgb, Filtered.GetPixel(Size.Width - 2, Size.Height - 2).ToArgb)
+            Next
+        Next
     End Sub
 
 End Class

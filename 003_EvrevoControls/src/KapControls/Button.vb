@@ -146,7 +146,7 @@ Public Class Button
             Dim TextSize As Drawing.SizeF
 
             ' A fresh, fully transparent bitmap is made on each redraw, so earlier text never
-            ' shows through, unlike Label, which reuses its bitmap.
+            ' shows through, as in Label.
             _KImage = New System.Drawing.Bitmap(Me.Width, Me.Height)
             _GImage = Drawing.Graphics.FromImage(_KImage)
             _GImage.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
@@ -190,8 +190,11 @@ Public Class Button
 
             _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)), System.Drawing.StringFormat.GenericTypographic)
             _GBrush.Dispose()
+            _GImage.Dispose()
 
+            ' The stored bitmap is disposed before the entry is replaced.
             If _images.Contains("Text") Then
+                DirectCast(_images.Item("Text"), Drawing.Bitmap).Dispose()
                 _images.Item("Text") = _KImage
             Else
                 _images.Add("Text", _KImage)
@@ -202,7 +205,7 @@ Public Class Button
             Me.BufferImages("Background", Me._state, "Text", "Foreground")
 
         End If
-        Me.OutputBuffer()
+        If Me.Visible Then Me.OutputBuffer()
 
     End Sub
 

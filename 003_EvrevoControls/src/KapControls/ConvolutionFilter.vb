@@ -1,25 +1,26 @@
 Namespace KapControls
 Public Class ConvolutionFilter
     ''' <summary>
-    ''' Returns a new bitmap 12 pixels wider and taller than the source, which is only read. Only x
-    ''' 3..49 and y 3..29 are computed, and every other buffer pixel keeps its initial value.
-    ''' Neighbours at x±1 and y±1 are read, so the source must be at least 51 wide and 31 high, or
-    ''' GetPixel throws ArgumentOutOfRangeException.
+    ''' Returns a new bitmap of the source's size, which is only read. Every pixel with all eight
+    ''' neighbours in the source is computed; the one-pixel edge, which has not, is the source's own.
+    ''' A source less than 3 wide or high is copied as it is.
     ''' </summary>
     Public Shared Function Convolve3x3(ByVal _Bitmap As Bitmap, ByVal m As ConvolutionMatrix) As Bitmap
 
-        Dim _Buffer As New Bitmap(_Bitmap.Width + 12, _Bitmap.Height + 12)
+        Dim _Buffer As New Bitmap(_Bitmap.Width, _Bitmap.Height)
         Dim GrBuffer As Graphics
         GrBuffer = System.Drawing.Graphics.FromImage(_Buffer)
+        GrBuffer.DrawImage(_Bitmap, 0, 0, _Bitmap.Width, _Bitmap.Height)
+        GrBuffer.Dispose()
 
-        Dim MaxY As Integer = 30
-        Dim MaxX As Integer = 50
-        Dim y As Integer = 3
+        Dim MaxY As Integer = _Bitmap.Height - 1
+        Dim MaxX As Integer = _Bitmap.Width - 1
+        Dim y As Integer = 1
         Dim x As Integer
         Dim rr As Integer, rg As Integer, rb As Integer, ra As Integer
 
         While y < MaxY
-            x = 3
+            x = 1
             While x < MaxX
 
                 ra = 0

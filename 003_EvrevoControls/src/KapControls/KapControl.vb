@@ -780,7 +780,7 @@ Public Class KapControl
             Return Me._alpha
         End Get
         Set(ByVal Value As Integer)
-            If Value > 0 AndAlso Value < 255 Then
+            If Value >= 0 AndAlso Value <= 255 Then
                 Me._alpha = Value
             ElseIf Value < 0 Then
                 Me._alpha = 0
@@ -960,8 +960,12 @@ Public Class KapControl
                         ' WebRequest.Create throws on a string that is not a valid URI. That
                         ' error, and any download or decode error, ends in the empty Catch with
                         ' image still Nothing.
+                        ' The response is closed once read, so the connection is free again; the
+                        ' bitmap is a copy, as an image read from a stream needs that stream open.
                         Dim o As Net.WebRequest = System.Net.WebRequest.Create(imageFilePath)
-                        image = System.Drawing.Image.FromStream(o.GetResponse().GetResponseStream)
+                        Using r As Net.WebResponse = o.GetResponse(), i As System.Drawing.Image = System.Drawing.Image.FromStream(r.GetResponseStream)
+                            image = New Bitmap(i)
+                        End Using
                     Catch ex As Exception
                     End Try
 
@@ -992,8 +996,8 @@ Public Class KapControl
     End Function
 
     ''' <summary>
-    ''' With caching off, the file is read again on every call. A missing or unreadable file throws
-    ''' from FromFile here, while the cached path returns Nothing for an unknown name.
+    ''' With caching off, the file is read again on every call. A missing or unreadable file gives
+    ''' Nothing, as the cached path does for an unknown name, so the caller draws no image.
     ''' </summary>
     Public Function GetImage(ByVal imageName As String) As System.Drawing.Bitmap
         If Me.CacheImages Then
@@ -1007,7 +1011,11 @@ Public Class KapControl
             ' Retrieve the filename and load in the image
             Dim s As String = Me.GetImageFileName(imageName)
             If Not s Is Nothing Then
-                Dim i As System.Drawing.Bitmap = System.Drawing.Image.FromFile(s)
+                Dim i As System.Drawing.Bitmap = Nothing
+                Try
+                    i = System.Drawing.Image.FromFile(s)
+                Catch ex As Exception
+                End Try
                 If Not i Is Nothing Then
                     Return i
                 Else
@@ -1061,6 +1069,13 @@ Public Class KapControl
                 End If
 
                 Return False
+
+            Case "Circle", "Ellipse"
+
+                ' Inside the ellipse that fills the hit area (a circle when the area is square)
+                Dim rx As Double = Me._hitArea.Width / 2
+                Dim ry As Double = Me._hitArea.Height / 2
+                Return ((x - Me._hitArea.X - rx) / rx) ^ 2 + ((y - Me._hitArea.Y - ry) / ry) ^ 2 <= 1
 
         End Select
 
@@ -1347,6 +1362,7 @@ Public Class Image
 
         ' Skips the redraw when there is no source or the control is hidden. With caching on,
         ' Source goes through GetImage, so a path that failed to load counts as no source.
+        ' A hidden control's buffer isn't drawn on the screen either.
         If Me.Changed AndAlso Not Me.Source Is Nothing AndAlso Me.Visible Then
             ' Check that the buffer is valid.
             Me.CheckBuffer()
@@ -1356,7 +1372,7 @@ Public Class Image
         ' Draw the buffer on the screen.
         ' (on NOPAINT it really draws the buffer into the widget's 
         '           buffer ready for a forece repaint)
-        Me.OutputBuffer()
+        If Me.Visible Then Me.OutputBuffer()
 
     End Sub
 

@@ -51,7 +51,7 @@ Public Class Label
         Set(ByVal Value As String)
             If Value <> _fontName Then Me.Changed = True
             _fontName = Value
-            _font = New Drawing.Font(_fontName, _fontSize)
+            _font = New Drawing.Font(_fontName, _fontSize, _fontStyle)
         End Set
     End Property
 
@@ -296,6 +296,7 @@ Public Class Label
 
             _GImage.DrawString(Me.Text, Me._font, _GBrush, New Drawing.RectangleF(TextOffsetX, TextOffsetY, CType(TextSize.Width, Integer), CType(TextSize.Height, Integer)), System.Drawing.StringFormat.GenericTypographic)
             _GBrush.Dispose()
+            _GImage.Dispose()
 
             ' A stored bitmap other than the one just drawn is disposed before the entry is
             ' replaced.
@@ -313,9 +314,9 @@ Public Class Label
             Me.BufferImages("Background", "Text", "Foreground")
 
         End If
-        ' Runs on every paint, so an unchanged label repaints from the existing buffer without
-        ' redrawing its text.
-        Me.OutputBuffer()
+        ' Runs on every paint while the label is visible, so an unchanged label repaints from the
+        ' existing buffer without redrawing its text.
+        If Me.Visible Then Me.OutputBuffer()
 
     End Sub
 
