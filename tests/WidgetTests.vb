@@ -100,4 +100,87 @@ Public Class WidgetTests
         Assert.Null(AppSettings.SelectNode("evrevo/startup/widget[contains(.,'Broken')]"))
     End Sub
 
+    ' A script's Graphics (CGraphics on its bitmap).
+
+    <Fact>
+    Public Sub GraphicsClearRectClearsTheArea()
+        Dim Bmp As New Bitmap(40, 30, Imaging.PixelFormat.Format32bppPArgb)
+        Dim Graphics As New CGraphics(Bmp)
+        Graphics.oGraphics.Clear(Color.White)
+        Graphics.ClearRect(10, 10, 10, 10)
+        Assert.Equal(0, CInt(Bmp.GetPixel(15, 15).A))
+        Assert.Equal(255, CInt(Bmp.GetPixel(5, 5).A))
+    End Sub
+
+    <Fact>
+    Public Sub GraphicsShadowedTextWithHaloIsDrawn()
+        Dim Bmp As New Bitmap(120, 30)
+        Dim Graphics As New CGraphics(Bmp)
+        Graphics.StringShadow = True
+        Graphics.StringHalo = True
+        Graphics.DrawString("WWW", 0, 0)
+        ' the shadow is at most 120 opaque, the black text itself fully
+        Assert.Contains(Enumerable.Range(0, 120 * 30), Function(i) Bmp.GetPixel(i Mod 120, i \ 120).A > 200)
+    End Sub
+
+    <Fact>
+    Public Sub GraphicsEndRotateEndsRotationAfterShadowedText()
+        Dim Graphics As New CGraphics(New Bitmap(50, 50))
+        Graphics.BeginRotate(90, 25, 25)
+        Graphics.StringShadow = True
+        Graphics.DrawString("a", 0, 0)
+        Graphics.EndRotate()
+        Assert.True(Graphics.oGraphics.Transform.IsIdentity)
+    End Sub
+
+    <Fact>
+    Public Sub GraphicsLoadImageReadsAFileOpenElsewhere()
+        Dim Png As String = Path.Combine(Path.GetTempPath(), "evrevo-" & Guid.NewGuid.ToString("N") & ".png")
+        Dim Bmp As New Bitmap(4, 3)
+        Bmp.Save(Png, Imaging.ImageFormat.Png)
+        Using Holder As New FileStream(Png, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Assert.Equal(4, New CGraphics(New Bitmap(1, 1)).LoadImage(Png).Width)
+        End Using
+        File.Delete(Png)
+    End Sub
+
+    <Fact>
+    Public Sub GraphicsLoadWebImageManyTimes()
+        Dim Free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Free.Start()
+        Dim Url As String = "http://127.0.0.1:" & CType(Free.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        Free.Stop()
+        Dim Png As New MemoryStream
+        Dim Bmp As New Bitmap(4, 3)
+        Bmp.Save(Png, Imaging.ImageFormat.Png)
+        Dim Server As New Net.HttpListener
+        Server.Prefixes.Add(Url)
+        Server.Start()
+        Dim Serve As New Threading.Thread(Sub()
+                                              Try
+                                                  Do
+                                                      Dim Context As Net.HttpListenerContext = Server.GetContext()
+                                                      Context.Response.ContentLength64 = Png.Length
+                                                      Context.Response.OutputStream.Write(Png.ToArray(), 0, CInt(Png.Length))
+                                                      Context.Response.Close()
+                                                  Loop
+                                              Catch ex As Exception
+                                              End Try
+                                          End Sub)
+        Serve.IsBackground = True
+        Serve.Start()
+        ' more than the two connections a host gets at once
+        Dim Loaded As Integer = 0
+        Dim Client As New Threading.Thread(Sub()
+                                               For i As Integer = 1 To 4
+                                                   If New CGraphics(New Bitmap(1, 1)).LoadWebImage(Url & "a.png") IsNot Nothing Then Loaded += 1
+                                               Next
+                                           End Sub)
+        Client.IsBackground = True
+        Client.Start()
+        Assert.True(Client.Join(20000), "the loads end")
+        Assert.Equal(4, Loaded)
+        Server.Close()
+    End Sub
+
 End Class

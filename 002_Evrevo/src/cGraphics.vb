@@ -112,12 +112,15 @@ Public Class CGraphics
     End Function
     Public Function LoadWebImage(ByVal szAddress As String) As Image
         Dim _WebReq As WebRequest = WebRequest.Create(szAddress)
-        Dim resPross As WebResponse = _WebReq.GetResponse
-        Dim imgStream As Stream = resPross.GetResponseStream
-        ' Image.FromStream needs its stream for the image's whole lifetime, so the response stream
-        ' is left open. GetResponse throws on a failed request.
-        Dim oImg As Image = Image.FromStream(imgStream)
-        Return oImg
+        Using resPross As WebResponse = _WebReq.GetResponse
+            Dim imgStream As Stream = resPross.GetResponseStream
+            ' Image.FromStream needs its stream for the image's whole lifetime, so a copy that
+            ' needs none is returned, and the response is closed to free its connection for the
+            ' next request. GetResponse throws on a failed request.
+            Using oImg As Image = Image.FromStream(imgStream)
+                Return New Bitmap(oImg)
+            End Using
+        End Using
     End Function
     Public Function DrawCacheImage(ByRef oImg As Image, ByVal x As Integer, ByVal y As Integer)
         oGraphics.DrawImage(oImg, x, y, oImg.Width, oImg.Height)

@@ -160,10 +160,12 @@ Public Class CGraphics
         Dim r As Rectangle
 
         Try
-            r = New Rectangle(x, y, width, height)
-            bmd = _Bitmap.LockBits(r, Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
+            ' Only the part of the area inside the bitmap is cleared; an area wholly outside it
+            ' clears nothing.
+            r = Rectangle.Intersect(New Rectangle(x, y, width, height), New Rectangle(0, 0, _Bitmap.Width, _Bitmap.Height))
+            bmd = _Bitmap.LockBits(r, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppArgb)
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
         For y = 0 To bmd.Height - 1
@@ -197,8 +199,12 @@ Public Class CGraphics
             ' The comparison is case sensitive, so only a lowercase ".ico" takes the FromFile
             ' branch. Image.FromFile keeps the file locked until the image is disposed.
             If Not FileInfo.Extension = ".ico" Then
-                Dim fsIn As New FileStream(szPath, FileMode.Open)
-                LoadImage = Bitmap.FromStream(fsIn)
+                Dim fsIn As New FileStream(szPath, FileMode.Open, FileAccess.Read)
+                ' An image read from a stream needs that stream for its whole life, so a copy
+                ' that needs none is returned and the stream is closed.
+                Using img As Image = Bitmap.FromStream(fsIn)
+                    LoadImage = New Bitmap(img)
+                End Using
                 fsIn.Close()
                 fsIn = Nothing
             Else
@@ -221,8 +227,12 @@ Public Class CGraphics
             szAddress = Nothing
 
             ' Any failure, including a network error or undecodable data, returns Nothing. The
-            ' request blocks until the response arrives.
-            Return Bitmap.FromStream(requestPic.GetResponse.GetResponseStream)
+            ' request blocks until the response arrives. The response is closed, which frees its
+            ' connection for the next request, so a copy of the image that needs no stream is
+            ' returned.
+            Using response As WebResponse = requestPic.GetResponse, img As Image = Bitmap.FromStream(response.GetResponseStream)
+                Return New Bitmap(img)
+            End Using
         Catch weException As WebException
             Return Nothing
         Catch ex As Exception
@@ -410,14 +420,14 @@ Public Class CGraphics
         ' If we have a shadow, draw it now
         If StringShadow Then
             ' Save the state
-            _Container = oGraphics.BeginContainer()
+            Dim sContainer As System.Drawing.Drawing2D.GraphicsContainer = oGraphics.BeginContainer()
             ' This hint is set inside the container, so EndContainer restores the previous one.
             oGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
             ' Move 2x2 to draw the shadow
             t = New System.Drawing.Drawing2D.Matrix(1, 0, 0, 1, 2, 2)
             ' This Transform is set inside the container, so EndContainer undoes the 2,2 offset.
-            ' _Container is the same field BeginRotate uses, and it is Nothing after this block.
+            ' The container is a local one, so the one BeginRotate keeps in _Container stays.
             oGraphics.Transform = t
 
             ' Setup the font and brush
@@ -434,8 +444,8 @@ Public Class CGraphics
             sBrush = Nothing
 
             ' Restore the state
-            oGraphics.EndContainer(_Container)
-            _Container = Nothing
+            oGraphics.EndContainer(sContainer)
+            sContainer = Nothing
         End If
 
         ' Draw the halo
@@ -445,9 +455,9 @@ Public Class CGraphics
             DrawHalo(text, x, y, width, height)
         End If
 
-        ' We're not using a halo, draw the string only if we're drawing
-        ' the fill, ie. not glow, not at the same time as the shadow
-        If StringOutline = False And StringHalo = False Or StringOutline And StringShadow Then
+        ' We're not using a halo or an outline, or the shadow has skipped
+        ' them both: draw the string itself
+        If StringOutline = False And StringHalo = False Or StringShadow Then
             ' Draw the text
             If width Is Nothing And height Is Nothing Then
                 oGraphics.DrawString(text, Font.oFont, Font.oBrush, New PointF(x, y), _StringFormat)
