@@ -100,7 +100,7 @@ Public Class WidgetTests
         Assert.Null(AppSettings.SelectNode("evrevo/startup/widget[contains(.,'Broken')]"))
     End Sub
 
-    ' A script's Graphics (CGraphics on its bitmap).
+    ' A script's Graphics (CGraphics on its bitmap) and Settings (CSettings on its config).
 
     <Fact>
     Public Sub GraphicsClearRectClearsTheArea()
@@ -181,6 +181,26 @@ Public Class WidgetTests
         Assert.True(Client.Join(20000), "the loads end")
         Assert.Equal(4, Loaded)
         Server.Close()
+    End Sub
+
+    Private Function TestConfig() As CSettings
+        Dim Config As String = Path.Combine(Path.GetTempPath(), "evrevo-" & Guid.NewGuid.ToString("N") & ".config")
+        File.WriteAllText(Config, "<widgetroot><kapinfo><name>Test</name></kapinfo></widgetroot>")
+        Return New CSettings(Config)
+    End Function
+
+    <Fact>
+    Public Sub SettingsNodeExistsCreatesOnlyWhenAsked()
+        Dim Settings As CSettings = TestConfig()
+        Assert.False(Settings.NodeExists("widgetroot/missing", False))
+        Assert.False(Settings.NodeExists("widgetroot/missing"))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsNodeExistsCreatesANodeNamedLikeTheStartOfItsParent()
+        Dim Settings As CSettings = TestConfig()
+        Assert.False(Settings.NodeExists("widgetroot/kapinfo/kap", True, "v"))
+        Assert.Equal("v", Settings.GetSettingNode("widgetroot/kapinfo/kap"))
     End Sub
 
 End Class

@@ -65,12 +65,13 @@ Public Class CSettings
             ' among ChildNodes, which List filters out.
             oXmlDoc.PreserveWhitespace = True
             Try
-                Dim oXmlReader As XmlTextReader = New XmlTextReader(szXML)
-                ' With no resolver, external DTDs and entities named in the file are not fetched
-                ' while loading.
-                oXmlReader.XmlResolver = Nothing
-                oXmlDoc.Load(oXmlReader)
-                oXmlReader.Close()
+                Using oXmlReader As XmlTextReader = New XmlTextReader(szXML)
+                    ' With no resolver, external DTDs and entities named in the file are not fetched
+                    ' while loading. The reader is closed also when the XML is malformed.
+                    oXmlReader.XmlResolver = Nothing
+                    oXmlDoc.Load(oXmlReader)
+                    oXmlReader.Close()
+                End Using
                 ' The path is recorded only after a successful load, and every later save writes
                 ' to it.
                 szXmlDoc = szXML
@@ -564,18 +565,17 @@ Public Class CSettings
         Try
             oNode = SelectNode(szPath)
             NodeExists = Not oNode Is Nothing
-            If oNode Is Nothing Then
+            If oNode Is Nothing And Create Then
                 'make node...
                 Dim aParse() As String = szPath.Split("/"c)
                 ' For example, "config/widgets/clock" gives the name "clock" and the parent path
                 ' "config/widgets". Only the last level is created, so the parent must already
-                ' exist. Replace removes every "/clock" in the path, so that text must not appear
-                ' anywhere else in it.
+                ' exist. Only the last "/clock" of the path is cut off.
                 Dim szName As String = aParse(aParse.Length - 1)
 
                 Dim mBuilder As New System.Text.StringBuilder : mBuilder.Append("/") : mBuilder.Append(szName)
 
-                szPath = szPath.Replace(mBuilder.ToString, "")
+                szPath = szPath.Substring(0, szPath.LastIndexOf(mBuilder.ToString))
                 mBuilder = Nothing
 
                 CreateNode(szName, szPath, Value)
