@@ -45,6 +45,7 @@ Public Class VSAEngine
 
     Public Sub Dispose() Implements IDisposable.Dispose
         GC.SuppressFinalize(Me)
+        If _Engine Is Nothing Then Exit Sub
         _Engine.Reset()
         _Engine.RevokeCache()
         _VBCodeItem = Nothing
@@ -234,11 +235,11 @@ Public Class VSAEngine
                 referenceKey = "using"
                 commentKey = "// "
             Case Else
-                pos = Script.IndexOf("Module WidgetScript")
+                pos = Script.IndexOf("Module WidgetScript", StringComparison.OrdinalIgnoreCase)
                 referenceKey = "Imports"
                 commentKey = "' "
         End Select
-        r = Script.Substring(0, pos)
+        r = Script.Substring(0, Math.Max(pos, 0))
         Dim referenceLines() As String = r.Split(CType(vbCr, Char))
         Dim i As Integer
         For i = 0 To referenceLines.Length - 1
@@ -285,11 +286,14 @@ Public Class VSAEngine
             ' run our proc
             cm.Invoke(Nothing, Parameters)
         Catch ex As Exception
-            If _Language.ToLower = "jscript.net" Then
-                Dim je As Microsoft.JScript.JScriptException = CType(ex.InnerException, Microsoft.JScript.JScriptException)
+            ' The script's own exception comes inside the one Invoke throws; a wrong number or
+            ' type of parameters comes by itself.
+            If Not ex.InnerException Is Nothing Then ex = ex.InnerException
+            If _Language.ToLower = "jscript.net" And TypeOf ex Is Microsoft.JScript.JScriptException Then
+                Dim je As Microsoft.JScript.JScriptException = CType(ex, Microsoft.JScript.JScriptException)
                 ve = New VsaError(je.Description, je.StackTrace, CInt(je.ErrorNumber), je.Line, je.Column)
-            ElseIf _Language.ToLower = "vb.net" Then
-                ve = New VsaError(ex.InnerException.Message, ex.InnerException.StackTrace, -1000, -1000, -1000)
+            Else
+                ve = New VsaError(ex.Message, ex.StackTrace, -1000, -1000, -1000)
             End If
             RaiseEvent [Error](ve)
         End Try
