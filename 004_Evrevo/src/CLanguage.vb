@@ -237,13 +237,14 @@ Public Class CLanguage
         wwWindowLevel = "Window Level"
         wwAlwaysOnTop = "Always on Top"
         wwRegularLevel = "Regular Level"
-        wwSendToBack = "Send to Back"
-        wwHide = "Hide"
+        wwSendToBack = "Always on Bottom"
+        wwHide = "Hidden (Foreplay)"
         wwTransparency = "Transparency"
         wwPercent = "Percent"
         wwTransLabel = "Sets the transparency level for the widget window."
         wwLevelLabel = "Sets the level of the widget window as it will appear and behave on your desktop."
         wwLockPosition = "Lock Window Position"
+        wwClickThrough = "Enable Click Through"
 
         ' General Window Buttons (Widget Settings, Lock etc)
         wsOk = "Ok"
