@@ -104,7 +104,7 @@ Public Class WidgetTests
 
     <Fact>
     Public Sub GraphicsClearRectClearsTheArea()
-        Dim Bmp As New Bitmap(40, 30, Imaging.PixelFormat.Format32bppPArgb)
+        Dim Bmp As New Bitmap(40, 30)
         Dim Graphics As New CGraphics(Bmp)
         Graphics.oGraphics.Clear(Color.White)
         Graphics.ClearRect(10, 10, 10, 10)

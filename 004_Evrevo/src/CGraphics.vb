@@ -163,7 +163,9 @@ Public Class CGraphics
             ' Only the part of the area inside the bitmap is cleared; an area wholly outside it
             ' clears nothing.
             r = Rectangle.Intersect(New Rectangle(x, y, width, height), New Rectangle(0, 0, _Bitmap.Width, _Bitmap.Height))
-            bmd = _Bitmap.LockBits(r, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppArgb)
+            ' Zero bytes are transparent in the premultiplied layout too; Mono's libgdiplus points
+            ' a lock in the bitmap's own layout (32bppArgb) at the bitmap's corner, not the area.
+            bmd = _Bitmap.LockBits(r, Imaging.ImageLockMode.WriteOnly, Imaging.PixelFormat.Format32bppPArgb)
         Catch ex As Exception
             Exit Sub
         End Try
