@@ -179,6 +179,18 @@ Public Class WidgetDialogTests
     End Sub
 
     <Fact>
+    Public Sub NumericInputRefusesNumberBeyondLong()
+        _Widget.BeginInvoke(New Action(Sub() Call New frmInput("Number:", "Number", Validation:=frmInput.SInputValidation.Numeric).ShowDialog()))
+        Dim Input As frmInput = OpenForm(Of frmInput)("Number")
+        OnThread(Input, Sub() Field(Of TextBox)(Input, "txtInput").Text = "99999999999999999999")
+        Input.BeginInvoke(New Action(Sub() Field(Of Button)(Input, "cmdOk").PerformClick()))
+        Dim Refusal As Form = OpenForm(Of Form)("Evrevo Input Validation")
+        OnThread(Refusal, AddressOf Refusal.Close)
+        Assert.True(Input.Visible, "the input stays open")
+        Click(Input, "cmdCancel")
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsWidgetsAboutPage()
         Dim About As MethodInfo = GetType(frmWidget).GetMethod("ItemAbout_Click", BindingFlags.NonPublic Or BindingFlags.Instance)
         OnThread(_Widget, Sub() About.Invoke(_Widget, New Object() {Nothing, Nothing}))

@@ -81,13 +81,17 @@ Partial Public Class frmInput
                     End If
                 Case SInputValidation.Numeric
                     ' IsNumeric accepts decimals, and CLng rounds to even, so "2.5" becomes 2.
-                    ' Text beyond the Long range throws.
+                    ' Text beyond the Long range is refused like text that is not a number.
                     If Not IsNumeric(txtInput.Text) Then
                         MsgBox("The value you have input is not a numeric value. Please try again.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Evrevo Input Validation")
                         'Bounce back here because we need to validate before exiting
                     Else
-                        DoClose = DialogResult.OK
-                        _ReturnValue = CLng(txtInput.Text)
+                        Try
+                            _ReturnValue = CLng(txtInput.Text)
+                            DoClose = DialogResult.OK
+                        Catch ex As OverflowException
+                            MsgBox("The value you have input is out of range. Please try again.", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "Evrevo Input Validation")
+                        End Try
                     End If
                 Case SInputValidation.RegExp
                     ' An empty pattern accepts anything. IsMatch succeeds on a partial match
