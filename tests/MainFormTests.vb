@@ -33,4 +33,23 @@ Public Class MainFormTests
         Assert.True(WaitFor(Function() ScreenColor(5, 5) <> Color.Red.ToArgb, 10), "the overlay is gone")
     End Sub
 
+    <Fact>
+    Public Sub ForeplayShowsWithItsLogoReadOnly()
+        StartProgram()
+        Settings.ForeplayBgColor = True
+        Settings.ForeplayColor = "#FF0000"
+        Settings.ForeplayUseLogo = True
+        ' Read-only even for root, as in a folder the user may not write to.
+        Dim Logo As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "resources", "foreplay.logo.png")
+        Diagnostics.Process.Start("chattr", "+i " & Logo).WaitForExit()
+        Try
+            XDoTool("key " & Settings.ForeplayKey)
+            Assert.True(WaitFor(Function() ScreenColor(5, 5) = Color.Red.ToArgb, 10), "the overlay shows")
+            XDoTool("mousemove 5 5 click 1")
+            Assert.True(WaitFor(Function() Not Settings.ForeplayActive, 10))
+        Finally
+            Diagnostics.Process.Start("chattr", "-i " & Logo).WaitForExit()
+        End Try
+    End Sub
+
 End Class

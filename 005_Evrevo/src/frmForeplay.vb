@@ -206,7 +206,7 @@ Public Class frmForeplay
                 If _ForeplayImage.Length > 0 Then
                     Dim fi As New IO.FileInfo(_ForeplayImage)
                     If fi.Exists Then
-                        Dim fi_s As New IO.FileStream(_ForeplayImage, IO.FileMode.Open)
+                        Dim fi_s As New IO.FileStream(_ForeplayImage, IO.FileMode.Open, IO.FileAccess.Read)
                         img = Image.FromStream(fi_s)
                         fi_s.Close()
                     End If
@@ -236,7 +236,7 @@ Public Class frmForeplay
         ' and a 281x268 logo, CInt rounds 1779.5 to even, giving (1780, 406).
         If _ForeplayUseLogo Then
             Dim tmpp2 As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
-            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open)
+            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open, IO.FileAccess.Read)
             Dim tmp2 As Image = Image.FromStream(tmpp2_fs)
             tmpp2_fs.Close()
             g.DrawImage(tmp2, CInt((_Bounds.Width - tmp2.Width) / 2), CInt((_Bounds.Height - tmp2.Height) / 2), 281, 268)
