@@ -52,4 +52,11 @@ Public Class MainFormTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ForeplayDisposesBeforeShowAndTwice()
+        Dim Overlay As New frmForeplay
+        Overlay.Dispose()
+        Overlay.Dispose()
+    End Sub
+
 End Class

@@ -310,7 +310,7 @@ Public Class frmForeplay
     ''' Show rebuild it from the current properties.
     ''' </summary>
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        _Bg.Dispose()
+        If Not (_Bg Is Nothing) Then _Bg.Dispose()
         _Bg = Nothing
     End Sub
 
@@ -344,7 +344,7 @@ Public Class frmForeplay
     ''' Destroys the native window after releasing the bitmap.
     ''' </summary>
     Public Sub Close()
-        _Bg.Dispose()
+        If Not (_Bg Is Nothing) Then _Bg.Dispose()
         DestroyHandle()
     End Sub
 #End Region
