@@ -217,7 +217,7 @@ Public Class frmForeplay
                 If img Is Nothing Then
                     Dim bgc As Color = ColorTranslator.FromHtml(_ForeplayColor)
                     Dim b As New SolidBrush(bgc)
-                    g.FillRectangle(b, _Bounds)
+                    g.FillRectangle(b, 0, 0, _Bounds.Width, _Bounds.Height)
                 Else
                     DrawImageTiled(g, img, 0, 0, 0, 0, _Bounds.Width, _Bounds.Height, img.Width, img.Height)
                 End If
