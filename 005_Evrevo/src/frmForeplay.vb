@@ -174,6 +174,7 @@ Public Class frmForeplay
 
                 tempGfx.Dispose()
                 tempGfx = Nothing
+                tempBitmap.Dispose()
             Case WM_LBUTTONUP, WM_RBUTTONUP, WM_MBUTTONUP
                 ' Any button release is passed to the main window as WM_HOTKEY with this id and
                 ' lParam 1. The main window matches on that id.
