@@ -208,7 +208,10 @@ Public Class frmForeplay
                     Dim fi As New IO.FileInfo(_ForeplayImage)
                     If fi.Exists Then
                         Dim fi_s As New IO.FileStream(_ForeplayImage, IO.FileMode.Open, IO.FileAccess.Read)
-                        img = Image.FromStream(fi_s)
+                        ' A copy, as an image read from a stream needs that stream for its life.
+                        Dim fi_img As Image = Image.FromStream(fi_s)
+                        img = New Bitmap(fi_img)
+                        fi_img.Dispose()
                         fi_s.Close()
                     End If
                     fi = Nothing
@@ -239,10 +242,10 @@ Public Class frmForeplay
             Dim tmpp2 As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
             Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open, IO.FileAccess.Read)
             Dim tmp2 As Image = Image.FromStream(tmpp2_fs)
-            tmpp2_fs.Close()
             g.DrawImage(tmp2, CInt((_Bounds.Width - tmp2.Width) / 2), CInt((_Bounds.Height - tmp2.Height) / 2), 281, 268)
             tmp2.Dispose()
             tmp2 = Nothing
+            tmpp2_fs.Close()
         End If
 
         g.Dispose()
