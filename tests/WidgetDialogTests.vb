@@ -180,7 +180,11 @@ Public Class WidgetDialogTests
 
     <Fact>
     Public Sub NumericInputRefusesNumberBeyondLong()
-        _Widget.BeginInvoke(New Action(Sub() Call New frmInput("Number:", "Number", Validation:=frmInput.SInputValidation.Numeric).ShowDialog()))
+        Dim Done As Boolean = False
+        _Widget.BeginInvoke(New Action(Sub()
+                                           Call New frmInput("Number:", "Number", Validation:=frmInput.SInputValidation.Numeric).ShowDialog()
+                                           Done = True
+                                       End Sub))
         Dim Input As frmInput = OpenForm(Of frmInput)("Number")
         OnThread(Input, Sub() Field(Of TextBox)(Input, "txtInput").Text = "99999999999999999999")
         Input.BeginInvoke(New Action(Sub() Field(Of Button)(Input, "cmdOk").PerformClick()))
@@ -188,6 +192,7 @@ Public Class WidgetDialogTests
         OnThread(Refusal, AddressOf Refusal.Close)
         Assert.True(Input.Visible, "the input stays open")
         Click(Input, "cmdCancel")
+        Assert.True(WaitFor(Function() Done), "the input closes")
     End Sub
 
     <Fact>
