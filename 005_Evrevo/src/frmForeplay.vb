@@ -174,6 +174,7 @@ Public Class frmForeplay
 
                 tempGfx.Dispose()
                 tempGfx = Nothing
+                tempBitmap.Dispose()
             Case WM_LBUTTONUP, WM_RBUTTONUP, WM_MBUTTONUP
                 ' Any button release is passed to the main window as WM_HOTKEY with this id and
                 ' lParam 1. The main window matches on that id.
@@ -206,8 +207,11 @@ Public Class frmForeplay
                 If _ForeplayImage.Length > 0 Then
                     Dim fi As New IO.FileInfo(_ForeplayImage)
                     If fi.Exists Then
-                        Dim fi_s As New IO.FileStream(_ForeplayImage, IO.FileMode.Open)
-                        img = Image.FromStream(fi_s)
+                        Dim fi_s As New IO.FileStream(_ForeplayImage, IO.FileMode.Open, IO.FileAccess.Read)
+                        ' A copy, as an image read from a stream needs that stream for its life.
+                        Dim fi_img As Image = Image.FromStream(fi_s)
+                        img = New Bitmap(fi_img)
+                        fi_img.Dispose()
                         fi_s.Close()
                     End If
                     fi = Nothing
@@ -217,7 +221,7 @@ Public Class frmForeplay
                 If img Is Nothing Then
                     Dim bgc As Color = ColorTranslator.FromHtml(_ForeplayColor)
                     Dim b As New SolidBrush(bgc)
-                    g.FillRectangle(b, _Bounds)
+                    g.FillRectangle(b, 0, 0, _Bounds.Width, _Bounds.Height)
                 Else
                     DrawImageTiled(g, img, 0, 0, 0, 0, _Bounds.Width, _Bounds.Height, img.Width, img.Height)
                 End If
@@ -236,12 +240,12 @@ Public Class frmForeplay
         ' and a 281x268 logo, CInt rounds 1779.5 to even, giving (1780, 406).
         If _ForeplayUseLogo Then
             Dim tmpp2 As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
-            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open)
+            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open, IO.FileAccess.Read)
             Dim tmp2 As Image = Image.FromStream(tmpp2_fs)
-            tmpp2_fs.Close()
             g.DrawImage(tmp2, CInt((_Bounds.Width - tmp2.Width) / 2), CInt((_Bounds.Height - tmp2.Height) / 2), 281, 268)
             tmp2.Dispose()
             tmp2 = Nothing
+            tmpp2_fs.Close()
         End If
 
         g.Dispose()
@@ -310,7 +314,7 @@ Public Class frmForeplay
     ''' Show rebuild it from the current properties.
     ''' </summary>
     Public Sub Dispose() Implements System.IDisposable.Dispose
-        _Bg.Dispose()
+        If Not (_Bg Is Nothing) Then _Bg.Dispose()
         _Bg = Nothing
     End Sub
 
@@ -344,7 +348,7 @@ Public Class frmForeplay
     ''' Destroys the native window after releasing the bitmap.
     ''' </summary>
     Public Sub Close()
-        _Bg.Dispose()
+        If Not (_Bg Is Nothing) Then _Bg.Dispose()
         DestroyHandle()
     End Sub
 #End Region
