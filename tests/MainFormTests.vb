@@ -39,17 +39,13 @@ Public Class MainFormTests
         Settings.ForeplayBgColor = True
         Settings.ForeplayColor = "#FF0000"
         Settings.ForeplayUseLogo = True
-        ' Read-only even for root, as in a folder the user may not write to.
-        Dim Logo As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "resources", "foreplay.logo.png")
-        Diagnostics.Process.Start("chattr", "+i " & Logo).WaitForExit()
-        Try
+        ' Held open for reading only, as a file that may not be written to.
+        Using Logo As New IO.FileStream(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "resources", "foreplay.logo.png"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             XDoTool("key " & Settings.ForeplayKey)
             Assert.True(WaitFor(Function() ScreenColor(5, 5) = Color.Red.ToArgb, 10), "the overlay shows")
             XDoTool("mousemove 5 5 click 1")
             Assert.True(WaitFor(Function() Not Settings.ForeplayActive, 10))
-        Finally
-            Diagnostics.Process.Start("chattr", "-i " & Logo).WaitForExit()
-        End Try
+        End Using
     End Sub
 
     <Fact>
