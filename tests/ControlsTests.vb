@@ -1,7 +1,5 @@
-Imports System.IO
 Imports System.Reflection
 Imports Evrevo
-Imports Evrevo_Controls
 
 ''' <summary>
 ''' EvrevoControls from a widget's script: the shipped Controls widget, with a CControls text box (txtName) and
