@@ -91,6 +91,19 @@ Public Class WidgetTests
     End Sub
 
     <Fact>
+    Public Sub ScriptSettingsCallsOnMissingAttributeOrNodeGiveEmptyOrFalse()
+        WriteTestWidget("Missing", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & _
+            "Widget.Left = 20 + Len(Settings.GetSettingAttribute(""widgetroot/kapinfo/name"", ""none"")) + " & _
+            "Len(Settings.SetAttributeValue(""widgetroot/kapinfo/name"", ""none"", ""x"")) + " & _
+            "If(Settings.CreateNode(""a"", ""widgetroot/none""), 1, 0) + If(Settings.DeleteNode(""widgetroot/none""), 1, 0)" & vbCrLf & _
+            "End Sub" & vbCrLf & "End Module")
+        Dim Widget As frmWidget = OpenTestWidget("Missing")
+        Assert.True(WaitFor(Function() Widget.Left = 20, 10))
+        Widget.Invoke(New MethodInvoker(AddressOf Widget.Close))
+        Assert.True(WaitFor(Function() OpenWidgetDict("Missing") Is Nothing, 10))
+    End Sub
+
+    <Fact>
     Public Sub ScriptErrorAlertsInsteadOfWindow()
         WriteTestWidget("Broken", "Module WidgetScript" & vbCrLf & "Sub OnLoad()" & vbCrLf & "Dim x As = 1" & vbCrLf & "End Sub" & vbCrLf & "End Module")
         Dim Evrevo As New CEvrevo

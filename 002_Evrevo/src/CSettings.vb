@@ -84,7 +84,7 @@ Public Class CSettings
     Public Function GetSettingAttribute(ByVal szPath As String, ByVal szAttrib As String) As String
         Try
             oNode = SelectNode(szPath)
-            If oNode Is Nothing Then
+            If oNode Is Nothing OrElse oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
                 GetSettingAttribute = ""
             Else
                 GetSettingAttribute = oNode.Attributes.GetNamedItem(szAttrib).Value
@@ -115,7 +115,7 @@ Public Class CSettings
     Public Function SetAttributeValue(ByVal szPath As String, ByVal szAttrib As String, ByVal szVal As String) As String
         Try
             oNode = SelectNode(szPath)
-            If Not oNode Is Nothing Then
+            If Not oNode Is Nothing AndAlso Not oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
                 oNode.Attributes.GetNamedItem(szAttrib).Value = szVal
                 SetAttributeValue = szVal
                 oNode = Nothing
@@ -141,6 +141,7 @@ Public Class CSettings
             Dim oNewNode As XmlNode = oXmlDoc.CreateNode(XmlNodeType.Element, szName, "")
             oNewNode.InnerText = szVal
             oNode = SelectNode(szParentPath)
+            If oNode Is Nothing Then Return False
             oNode.AppendChild(oNewNode)
             oXmlDoc.Save(szXmlDoc)
 
@@ -158,6 +159,7 @@ Public Class CSettings
             Dim oNewNode As XmlNode = oXmlDoc.CreateNode(XmlNodeType.Element, szName, "")
             oNewNode.InnerText = szVal
             oNode = SelectNode(szParentPath)
+            If oNode Is Nothing Then Return Nothing
             CreateReturnNode = oNode.AppendChild(oNewNode)
             oXmlDoc.Save(szXmlDoc)
 
@@ -174,6 +176,7 @@ Public Class CSettings
             Dim oNewAttrib As XmlNode = oXmlDoc.CreateAttribute(szName)
             oNewAttrib.Value = szVal
             oNode = SelectNode(szParentPath)
+            If oNode Is Nothing Then Return False
             oNode.Attributes.Append(DirectCast(oNewAttrib, XmlAttribute))
             oXmlDoc.Save(szXmlDoc)
 
@@ -226,6 +229,7 @@ Public Class CSettings
     Public Function DeleteNode(ByVal szPath As String) As Boolean
         Try
             oNode = SelectNode(szPath)
+            If oNode Is Nothing Then Return False
             oNode.ParentNode.RemoveChild(oNode)
             DeleteNode = True
         Catch ex As XmlException
@@ -237,6 +241,7 @@ Public Class CSettings
     Public Function DeleteWidgetFromStartup(ByVal szFile As String) As Boolean
         Try
             oNode = SelectNode(szFile)
+            If oNode Is Nothing Then Return False
             oNode.ParentNode.RemoveChild(oNode)
             DeleteWidgetFromStartup = True
         Catch ex As XmlException

@@ -109,9 +109,7 @@ Public Class CSettings
     Default Public Property Node(ByVal szPath As String, Optional ByVal szAttrib As String = "") As String
 
         Get
-            ' Only a missing node gives "". A named attribute must exist on the node, because
-            ' GetNamedItem returns Nothing for an absent one and reading Value then throws a
-            ' NullReferenceException that is not caught here.
+            ' A missing node or a missing named attribute gives "".
             Try
                 oNode = SelectNode(szPath)
                 If oNode Is Nothing Then
@@ -119,6 +117,8 @@ Public Class CSettings
                 Else
                     If szAttrib = String.Empty Then
                         Return oNode.InnerText
+                    ElseIf oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
+                        Return ""
                     Else
                         Return oNode.Attributes.GetNamedItem(szAttrib).Value
                     End If
@@ -130,13 +130,13 @@ Public Class CSettings
 
         Set(ByVal Value As String)
             Try
-                ' A missing node is ignored, and the setter never creates an attribute, so use
-                ' CreateNode or CreateAttribute first. Changes stay in memory until Save.
+                ' A missing node or attribute is ignored, and the setter never creates an attribute,
+                ' so use CreateNode or CreateAttribute first. Changes stay in memory until Save.
                 oNode = SelectNode(szPath)
                 If Not oNode Is Nothing Then
                     If szAttrib = String.Empty Then
                         oNode.InnerText = Value
-                    Else
+                    ElseIf Not oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
                         oNode.Attributes.GetNamedItem(szAttrib).Value = Value
                     End If
                 End If
@@ -327,11 +327,10 @@ Public Class CSettings
 
         Try
             oNode = SelectNode(szPath)
-            If oNode Is Nothing Then
+            ' A missing node or a missing attribute gives an empty string.
+            If oNode Is Nothing OrElse oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
                 GetSettingAttribute = String.Empty
             Else
-                ' The attribute must exist; an absent one throws a NullReferenceException, which
-                ' this catch does not handle.
                 GetSettingAttribute = oNode.Attributes.GetNamedItem(szAttrib).Value
             End If
             oNode = Nothing
@@ -379,8 +378,9 @@ Public Class CSettings
 
         Try
             oNode = SelectNode(szPath)
-            If Not oNode Is Nothing Then
-                ' The attribute must already exist; this never creates one.
+            If Not oNode Is Nothing AndAlso Not oNode.Attributes.GetNamedItem(szAttrib) Is Nothing Then
+                ' The attribute must already exist; this never creates one, and a missing one
+                ' gives an empty string.
                 oNode.Attributes.GetNamedItem(szAttrib).Value = szVal
                 SetAttributeValue = szVal
                 oNode = Nothing
@@ -434,8 +434,8 @@ Public Class CSettings
             Dim oNewNode As XmlNode = oXmlDoc.CreateNode(XmlNodeType.Element, szName, "")
             oNewNode.InnerText = szVal
             oNode = SelectNode(szParentPath)
-            ' The parent must exist; a missing one throws a NullReferenceException that is not
-            ' caught here.
+            ' The parent must exist; a missing one returns False.
+            If oNode Is Nothing Then Return False
             oNode.AppendChild(oNewNode)
             ' Saves at once, which also writes any pending edits made through the setters or
             ' Delete.
@@ -463,6 +463,7 @@ Public Class CSettings
             Dim oNewNode As XmlNode = oXmlDoc.CreateNode(XmlNodeType.Element, szName, "")
             oNewNode.InnerText = szVal
             oNode = SelectNode(szParentPath)
+            If oNode Is Nothing Then Return Nothing
             ' AppendChild returns the appended node, so the caller gets the live element in this
             ' document.
             CreateReturnNode = oNode.AppendChild(oNewNode)
@@ -490,7 +491,9 @@ Public Class CSettings
             oNewAttrib.Value = szVal
             oNode = SelectNode(szParentPath)
 
-            ' Append replaces an existing attribute of the same name. The parent node must exist.
+            ' Append replaces an existing attribute of the same name. The parent node must exist;
+            ' a missing one returns False.
+            If oNode Is Nothing Then Return False
             oNode.Attributes.Append(oNewAttrib)
             oXmlDoc.Save(szXmlDoc)
             oNewAttrib = Nothing
@@ -595,9 +598,9 @@ Public Class CSettings
     Public Function DeleteNode(ByVal szPath As String) As Boolean
 
         Try
-            ' The node must exist; a missing one throws a NullReferenceException that is not
-            ' caught. The removal is not saved until Save.
+            ' A missing node returns False. The removal is not saved until Save.
             oNode = SelectNode(szPath)
+            If oNode Is Nothing Then Return False
             Dim oNodeParent As XmlNode
             oNodeParent = oNode.ParentNode
             oNodeParent.RemoveChild(oNode)
