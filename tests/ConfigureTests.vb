@@ -117,6 +117,16 @@ Public Class ConfigureTests
     End Sub
 
     <Fact>
+    Public Sub OkWithSnapDistanceClearedSavesZeroAndCloses()
+        Dim Dialog As frmConfigure = Open()
+        Ctl(Dialog, "txtSnap").Text = ""
+        Ctl(Dialog, "cmdOk").PerformClick()
+        Assert.False(Dialog.Visible)
+        Assert.Equal("0", Node("widgets/snapdistance"))
+        Assert.Equal(0, Settings.SnapToScreenDistance)
+    End Sub
+
+    <Fact>
     Public Sub RunOnStartupMakesTheShortcutAndUncheckingRemovesIt()
         ' Mono has no Startup folder: the shortcut goes to the desktop's autostart folder.
         Dim Config As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())

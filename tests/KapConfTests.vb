@@ -84,6 +84,20 @@ Public Class KapConfTests
     End Sub
 
     <Fact>
+    Public Sub OkWithNumberBoxesClearedSavesZero()
+        For Each name As String In New String() {"txtSnap", "txtAboutTextSize", "txtEffectInt"}
+            Find(name).Text = ""
+        Next
+        CType(Find("cmdOk"), Button).PerformClick()
+        Assert.False(form.Visible)
+        Dim saved As New Evrevo.CSettings(tmpFile)
+        Assert.Equal("0", saved.GetSettingNode("evrevo/global/widgets/snapdistance"))
+        Assert.Equal("0", saved.GetSettingNode("evrevo/global/aboutboxen/aboutsize"))
+        Assert.Equal("0", saved.GetSettingNode("evrevo/global/alerts/interval"))
+        Assert.Equal(0, Evrevo.modMain.Settings.SnapToScreenDistance)
+    End Sub
+
+    <Fact>
     Public Sub BarItemClickSwitchesPanel()
         Dim bar As Evrevo.ButtonListBar = CType(Find("barMain"), Evrevo.ButtonListBar)
         ' The second button, Dialogs, lies between one and two button heights down.

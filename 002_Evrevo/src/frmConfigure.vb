@@ -1177,11 +1177,11 @@ Public Class frmConfigure
             Settings.SnapToScreenEdges = True
         End If
 
-        AppSettings.SetNodeValue("evrevo/global/widgets/snapdistance", txtSnap.Text)
-        ' CType throws InvalidCastException for text that is not a number, including empty text.
-        ' The exception leaves cmdOk_Click before AppSettings.Save and Close are reached. Text
-        ' such as "7.5" is rounded to 8, while the node above keeps the raw text.
-        Settings.SnapToScreenDistance = CType(txtSnap.Text, Integer)
+        AppSettings.SetNodeValue("evrevo/global/widgets/snapdistance", Val(txtSnap.Text))
+        ' Val reads text that is not a number, including empty text, as 0, so the node above and
+        ' the setting both hold a number. Text such as "7.5" is rounded to 8 here, while the node
+        ' keeps 7.5, which the next start rounds the same way.
+        Settings.SnapToScreenDistance = CType(Val(txtSnap.Text), Integer)
 
         'change language if it has been selected.
 

@@ -25,15 +25,15 @@ Public Class frmKapConf
     Private Sub cmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOk.Click
 
         oSettings.SetNodeValue("evrevo/global/aboutboxen/fontcolor", txtAboutFontColor.Text)
-        oSettings.SetNodeValue("evrevo/global/aboutboxen/aboutsize", txtAboutTextSize.Text)
-        oSettings.SetNodeValue("evrevo/global/aboutboxen/titlesize", txtAboutTitleSize.Text)
+        oSettings.SetNodeValue("evrevo/global/aboutboxen/aboutsize", Val(txtAboutTextSize.Text))
+        oSettings.SetNodeValue("evrevo/global/aboutboxen/titlesize", Val(txtAboutTitleSize.Text))
 
         ' This stores the list index, so the item order set in the designer is the saved format: 0
         ' Center Screen, 1 Top Center, 2 Bottom Center. -1 is saved when nothing is selected.
         oSettings.SetNodeValue("evrevo/global/alerts/position", cmbAlertPosition.SelectedIndex.ToString)
         oSettings.SetNodeValue("evrevo/global/alerts/effect", cmbAlertEffect.SelectedIndex.ToString)
-        oSettings.SetNodeValue("evrevo/global/alerts/interval", txtEffectInt.Text)
-        oSettings.SetNodeValue("evrevo/global/alerts/increment", txtEffectInc.Text)
+        oSettings.SetNodeValue("evrevo/global/alerts/interval", Val(txtEffectInt.Text))
+        oSettings.SetNodeValue("evrevo/global/alerts/increment", Val(txtEffectInc.Text))
 
         Dim oReg As RegistryKey
         Dim oKey As RegistryKey
@@ -87,20 +87,22 @@ Public Class frmKapConf
             Settings.SnapToScreenEdges = True
         End If
 
-        oSettings.SetNodeValue("evrevo/global/widgets/snapdistance", txtSnap.Text)
-        Settings.SnapToScreenDistance = txtSnap.Text
+        ' Val reads empty text or letters as 0, here as for the other number boxes, so the nodes
+        ' and the running values keep a number that the next start reads.
+        oSettings.SetNodeValue("evrevo/global/widgets/snapdistance", Val(txtSnap.Text))
+        Settings.SnapToScreenDistance = Val(txtSnap.Text)
 
         ' Settings are written out before the running globals are updated below.
         oSettings.SaveSettings()
 
         AboutFontColor = txtAboutFontColor.Text
-        AboutFontSize = txtAboutTextSize.Text
-        AboutTitleSize = txtAboutTitleSize.Text
+        AboutFontSize = Val(txtAboutTextSize.Text)
+        AboutTitleSize = Val(txtAboutTitleSize.Text)
 
         mbPosition = cmbAlertPosition.SelectedIndex
         mbEffect = cmbAlertEffect.SelectedIndex
-        mbInterval = txtEffectInt.Text
-        mbIncrement = txtEffectInc.Text
+        mbInterval = Val(txtEffectInt.Text)
+        mbIncrement = Val(txtEffectInc.Text)
 
         Settings.ShowConfig = True
 
