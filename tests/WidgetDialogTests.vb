@@ -135,6 +135,39 @@ Public Class WidgetDialogTests
     End Sub
 
     <Fact>
+    Public Sub SettingsApplyKeepsModalDialogOpen()
+        _Widget.BeginInvoke(New Action(Sub()
+                                           Using Modal As New frmSettings(New CSettings(_Config), _Widget)
+                                               Modal.ShowDialog()
+                                           End Using
+                                       End Sub))
+        Dim Dialog As frmSettings = OpenForm(Of frmSettings)()
+        Click(Dialog, "cmdApply")
+        Assert.False(WaitFor(Function() Not Dialog.Visible, 1), "the dialog stays open")
+        Click(Dialog, "cmdOk")
+        ' The widget closes only after its thread has left the modal loop.
+        Assert.True(WaitFor(Function() Dialog.IsDisposed))
+    End Sub
+
+    <Fact>
+    Public Sub HelpOnBrowseButtonIsAnswered()
+        OnThread(_Widget, Sub() _Widget.ItemSettings_Click(Nothing, Nothing))
+        Dim Dialog As frmSettings = OpenForm(Of frmSettings)()
+        OnThread(Dialog, Sub()
+                             Dim Row As Control.ControlCollection = Field(Of Panel)(Dialog, "pnlMain").Controls
+                             Dim Browse As Control = Row.Cast(Of Control)().First(Function(c) c.Tag Is Row("file"))
+                             ' WM_HELP, as F1 on the button sends it: a HELPINFO naming the button's window.
+                             Dim Info As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(28)
+                             Runtime.InteropServices.Marshal.WriteInt32(Info, 0, 28)
+                             Runtime.InteropServices.Marshal.WriteInt32(Info, 12, Browse.Handle.ToInt32())
+                             Dim Help As Message = Message.Create(Dialog.Handle, &H53, IntPtr.Zero, Info)
+                             GetType(frmSettings).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Dialog, New Object() {Help})
+                             Runtime.InteropServices.Marshal.FreeHGlobal(Info)
+                         End Sub)
+        Click(Dialog, "cmdCancel")
+    End Sub
+
+    <Fact>
     Public Sub WindowDialogValuesReachWidget()
         _Widget.BeginInvoke(New Action(Sub() _Widget.ItemWindowSettings_Click(Nothing, Nothing)))
         Dim Dialog As frmWidgetWindow = OpenForm(Of frmWidgetWindow)()

@@ -60,7 +60,7 @@ Partial Class frmSettings
         '
         'cmdApply
         '
-        Me.cmdApply.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdApply.DialogResult = System.Windows.Forms.DialogResult.None
         Me.cmdApply.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.cmdApply.Location = New System.Drawing.Point(312, 344)
         Me.cmdApply.Name = "cmdApply"

@@ -895,8 +895,10 @@ Partial Public Class frmSettings
                     Dim sc As SettingsControl = CType(_Controls(ctrl.Name), SettingsControl)
                     tooltip = sc.ToolTip
 
+                    ' A browse button has no row of its own; its Tag holds the row's text box, whose
+                    ' help it shows.
                     If tooltip Is Nothing And ctrl.Tag Is Nothing = False Then
-                        tooltip = CStr(ctrl.Tag)
+                        tooltip = CType(_Controls(CType(ctrl.Tag, Control).Name), SettingsControl).ToolTip
                     End If
                     Exit For
                 End If
