@@ -98,6 +98,15 @@ Public Class KapConfTests
     End Sub
 
     <Fact>
+    Public Sub BarItemReplacedThroughIndexerCanBeSelected()
+        Dim bar As Evrevo.ButtonListBar = CType(Find("barMain"), Evrevo.ButtonListBar)
+        bar.Items(1) = New Evrevo.ButtonListBarItem("Misc", "", "", True)
+        bar.Items(1).Selected = True
+        Assert.True(bar.Items(1).Selected)
+        Assert.False(bar.Items(0).Selected)
+    End Sub
+
+    <Fact>
     Public Sub BarItemClickSwitchesPanel()
         Dim bar As Evrevo.ButtonListBar = CType(Find("barMain"), Evrevo.ButtonListBar)
         ' The second button, Dialogs, lies between one and two button heights down.

@@ -64,9 +64,9 @@ Public Class ButtonListBarItems
             Return CType(Me.InnerList.Item(index), ButtonListBarItem)
         End Get
         Set(ByVal Value As ButtonListBarItem)
-            ' This writes through InnerList, so OnSetComplete does not run. The new item's
-            ' Owner and the bar's refresh depend on the caller.
-            Me.InnerList(index) = Value
+            ' This writes through List, so OnSetComplete gives the new item its Owner and
+            ' refreshes the bar.
+            Me.List(index) = Value
         End Set
     End Property
 
