@@ -112,6 +112,7 @@ Public Class CWidget
     Public Function RegisterObject(ByVal szPath As String) As Boolean
         ' register the function with widget
         Shell("regsvr32.exe /s """ & Replace(szPath, """", "") & """", AppWinStyle.Hide, True)
+        RegisterObject = True
 
     End Function
 
