@@ -99,6 +99,7 @@ Public Class CEvrevo
                     Dim tNewWidget As New Threading.Thread(AddressOf NewWidgetThread.Load)
                     tNewWidget.Start()
                     wIdget = Nothing
+                    OpenWidget = True
 
                 Else
                     ' Error out
@@ -125,6 +126,7 @@ Public Class CEvrevo
 
             ' Sender and event args are Nothing, so the menu handler must not read them.
             CurWidget.ItemClone_Click(Nothing, Nothing)
+            CloneWidget = True
 
         Else
             CloneWidget = False
@@ -138,6 +140,7 @@ Public Class CEvrevo
         If CurWidget IsNot Nothing Then
 
             CurWidget.ItemSettings_Click(Nothing, Nothing)
+            WidgetSettings = True
 
         Else
             WidgetSettings = False
@@ -151,6 +154,7 @@ Public Class CEvrevo
         If CurWidget IsNot Nothing Then
 
             CurWidget.ItemWindowSettings_Click(Nothing, Nothing)
+            WidgetWindow = True
 
         Else
             WidgetWindow = False
