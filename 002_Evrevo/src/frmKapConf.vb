@@ -53,6 +53,8 @@ Public Class frmKapConf
                 ' absent.
                 oKey.DeleteValue("Evrevo", False)
 
+                oKey.Close()
+
             Else
 
                 oKey.SetValue("Evrevo", Application.ExecutablePath)
