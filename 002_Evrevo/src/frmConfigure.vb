@@ -115,43 +115,43 @@ Public Class frmConfigure
         ' FileMode.Open throws if an icon file is missing, which stops the load before any
         ' settings reach the controls.
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\general.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
         fs = Nothing
 
         ListBox1.Items.Add(New KListItem(Language.listGeneral, objImage, Language.tagGeneral))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\widgets.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
         ListBox1.Items.Add(New KListItem(Language.listWidgets, objImage, Language.tagWidgets))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\hotkeys.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
         ListBox1.Items.Add(New KListItem(Language.listHotkeys, objImage, Language.tagHotkeys))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\foreplay.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
         ListBox1.Items.Add(New KListItem(Language.listForeplay, objImage, Language.tagForeplay))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\updates.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
         ListBox1.Items.Add(New KListItem(Language.listUpdates, objImage, Language.tagUpdates))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\advanced.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
         ListBox1.Items.Add(New KListItem(Language.listAdvanced, objImage, Language.tagAdvanced))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\debug.png", AppDataPath), IO.FileMode.Open)
-        objImage = Image.FromStream(fs)
+        objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
         ' The debug entry has an empty tag. It is matched by text in ListBox1_SelectedIndexChanged
@@ -1361,7 +1361,7 @@ Public Class frmConfigure
     Const SHCNF_IDLIST As Integer = &H0
     Const SHCNE_ALLEVENTS As Integer = &H7FFFFFFF
 
-    Private Declare Function SHGetSpecialFolderLocation Lib "shell32.dll" (ByVal hwndOwner As Integer, ByVal nFolder As Integer, ByVal pidl As ITEMIDLIST) As Integer
+    Private Declare Function SHGetSpecialFolderLocation Lib "shell32.dll" (ByVal hwndOwner As Integer, ByVal nFolder As Integer, ByRef pidl As ITEMIDLIST) As Integer
 
     ' Declare routine(s) to perform various shortcut functions
     Private Declare Function SHGetSpecialFolderLocationD Lib "Shell32.dll" Alias "SHGetSpecialFolderLocation" (ByVal hwndOwner As Integer, ByVal nFolder As Integer, ByRef ppidl As Integer) As Integer
@@ -1382,7 +1382,7 @@ Public Class frmConfigure
             sPath = Space(MAX_PATH)
             r = SHGetPathFromIDList(pidl.mkid.cb, sPath)
             If r Then
-                fGetSpecialFolder = sPath & "\"
+                fGetSpecialFolder = Split(sPath, Chr(0))(0) & "\"
             End If
         End If
     End Function
