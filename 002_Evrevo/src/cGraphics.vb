@@ -42,9 +42,10 @@ Public Class CGraphics
     End Sub
     ''' <summary>
     ''' This points all later drawing at another bitmap, with the same quality settings as the
-    ''' bitmap constructor. Font, Brush and Pen are kept.
+    ''' bitmap constructor. The old Graphics is disposed; Font, Brush and Pen are kept.
     ''' </summary>
     Public Sub ReInit(ByRef bmp As Bitmap)
+        oGraphics.Dispose()
         oGraphics = Graphics.FromImage(bmp)
         oGraphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
         oGraphics.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighQuality
@@ -112,12 +113,13 @@ Public Class CGraphics
     End Function
     Public Function LoadWebImage(ByVal szAddress As String) As Image
         Dim _WebReq As WebRequest = WebRequest.Create(szAddress)
-        Dim resPross As WebResponse = _WebReq.GetResponse
-        Dim imgStream As Stream = resPross.GetResponseStream
-        ' Image.FromStream needs its stream for the image's whole lifetime, so the response stream
-        ' is left open. GetResponse throws on a failed request.
-        Dim oImg As Image = Image.FromStream(imgStream)
-        Return oImg
+        Using resPross As WebResponse = _WebReq.GetResponse
+            Dim imgStream As Stream = resPross.GetResponseStream
+            ' Image.FromStream needs its stream for the image's whole lifetime, so the image is
+            ' copied before the response closes. GetResponse throws on a failed request.
+            Dim oImg As Image = New Bitmap(Image.FromStream(imgStream))
+            Return oImg
+        End Using
     End Function
     Public Function DrawCacheImage(ByRef oImg As Image, ByVal x As Integer, ByVal y As Integer)
         oGraphics.DrawImage(oImg, x, y, oImg.Width, oImg.Height)
@@ -215,6 +217,7 @@ Public Class CGraphics
         If Mode = 2 Then mMode = System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal
         Dim oBrush As New Drawing2D.LinearGradientBrush(New RectangleF(x, y, width, height), ColorTranslator.FromHtml(hexFrom), ColorTranslator.FromHtml(hexTo), mMode)
         oGraphics.FillRectangle(oBrush, x, y, width, height)
+        oBrush.Dispose()
     End Function
     'Draw Round Rect
     Public Function DrawRoundRect(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal radius As Integer, Optional ByVal bFill As Boolean = False)
@@ -224,6 +227,7 @@ Public Class CGraphics
         Else
             oGraphics.DrawPath(Pen.Pen, path)
         End If
+        path.Dispose()
     End Function
     Private Function GetRoundedRect(ByVal BaseRect As RectangleF, ByVal Radius As Single) As Drawing2D.GraphicsPath
         Dim RoundRect As New Drawing2D.GraphicsPath
