@@ -42,9 +42,10 @@ Public Class CGraphics
     End Sub
     ''' <summary>
     ''' This points all later drawing at another bitmap, with the same quality settings as the
-    ''' bitmap constructor. Font, Brush and Pen are kept.
+    ''' bitmap constructor. The old Graphics is disposed; Font, Brush and Pen are kept.
     ''' </summary>
     Public Sub ReInit(ByRef bmp As Bitmap)
+        oGraphics.Dispose()
         oGraphics = Graphics.FromImage(bmp)
         oGraphics.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
         oGraphics.CompositingQuality = System.Drawing.Drawing2D.CompositingQuality.HighQuality
@@ -218,6 +219,7 @@ Public Class CGraphics
         If Mode = 2 Then mMode = System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal
         Dim oBrush As New Drawing2D.LinearGradientBrush(New RectangleF(x, y, width, height), ColorTranslator.FromHtml(hexFrom), ColorTranslator.FromHtml(hexTo), mMode)
         oGraphics.FillRectangle(oBrush, x, y, width, height)
+        oBrush.Dispose()
     End Function
     'Draw Round Rect
     Public Function DrawRoundRect(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal radius As Integer, Optional ByVal bFill As Boolean = False)
@@ -227,6 +229,7 @@ Public Class CGraphics
         Else
             oGraphics.DrawPath(Pen.Pen, path)
         End If
+        path.Dispose()
     End Function
     Private Function GetRoundedRect(ByVal BaseRect As RectangleF, ByVal Radius As Single) As Drawing2D.GraphicsPath
         Dim RoundRect As New Drawing2D.GraphicsPath
