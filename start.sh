@@ -14,7 +14,7 @@ if [ -n "$need" ]; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null
 fi
-[ -f bin/Evrevo.exe ] || dotnet build 003_EvrevoControls/src/EvrevoControls.vbproj -nologo -v q
+[ -f bin/Evrevo.exe ] || dotnet build EvrevoControls/src/EvrevoControls.vbproj -nologo -v q
 if [ -z "${DISPLAY:-}" ]; then
     Xvfb :99 -screen 0 1280x1024x24 -nolisten tcp -noreset >/dev/null 2>&1 &
     while [ ! -e /tmp/.X11-unix/X99 ]; do sleep 0.2; done
