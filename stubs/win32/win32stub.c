@@ -1,6 +1,6 @@
 /* Stand-in for the Windows DLLs the program declares (user32, kernel32, shell32, uxtheme, gdi32, HHCtrl.ocx),
  * for running under Mono on Linux. Built by Carbon.vbproj into bin/libwin32stub.so and mapped by the dllmaps in
- * Evrevo.exe.config (002_Evrevo/src/App.config), Carbon.dll.config and EvrevoControls.dll.config.
+ * Evrevo.exe.config (Evrevo/src/App.config), Carbon.dll.config and EvrevoControls.dll.config.
  * SendMessage hands the message to the program's own window through Mono's WinForms dispatch; hotkeys are keys
  * grabbed on the X display, whose presses come to the window as WM_HOTKEY; SetWindowPos shows, hides and raises
  * the window on Mono's X display; window and class longs are stored and read back; the rest answers as Windows
