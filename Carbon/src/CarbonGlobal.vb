@@ -1,9 +1,6 @@
 Option Strict On
 Option Explicit On 
 
-
-Imports CarbonNet
-
 Module CarbonGlobal
     ''' <summary>
     ''' Stays Nothing until first assigned; module field, so one copy app-wide.
