@@ -137,7 +137,7 @@ Partial Public Class CarbonColorDialog
     ''' face plus icon) and rest (monochrome icon only). The mouse handlers only swap between these
     ''' images.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CarbonColorDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         AddHandler cbColor.ColorSelected, AddressOf ColorBar_ColorSelected
 

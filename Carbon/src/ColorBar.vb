@@ -140,7 +140,7 @@ Public Class ColorBar
     Private Declare Function SetCursor Lib "user32.dll" (ByVal hCursor As Integer) As Integer
     Private _Dropper As Boolean
     Private _DropperCursor As Cursor
-    Private Sub SliderArrow_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub ColorBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         'If in bounds
         If e.X > 0 And e.X < 203 And e.Y > 0 And e.Y < 20 Then
             Me.SetDropperCursor()

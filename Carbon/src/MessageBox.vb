@@ -146,7 +146,7 @@ Public Class MessageBox
         MyBase.OnPaint(e)
     End Sub
 
-    Private Sub frmMsg_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub MessageBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyData = (Keys.Alt Or Keys.F4) Then
             e.Handled = True
 
@@ -197,7 +197,7 @@ Public Class MessageBox
         End If
     End Sub
 
-    Private Sub frmMsg_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+    Private Sub MessageBox_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         Me.Focus()
     End Sub
 
