@@ -521,31 +521,31 @@ Partial Public Class CarbonColorDialog
 
         Else
 
-            Dim b1 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDark), b2 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlLightLight), b3 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDarkDark)
+            Dim darkPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDark), lightPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlLightLight), darkDarkPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDarkDark)
 
-            Dim b As New System.Drawing.Rectangle(0, 0, 19, 19)
+            Dim frame As New System.Drawing.Rectangle(0, 0, 19, 19)
 
             If Pressed = True Then
 
-                g.DrawRectangle(b1, b)
+                g.DrawRectangle(darkPen, frame)
 
                 ' Light lines on the right and bottom make the face look sunk. The other branch
                 ' puts them top and left so it looks raised.
-                g.DrawLine(b2, 18, 1, 18, 18)
-                g.DrawLine(b2, 2, 18, 18, 18)
+                g.DrawLine(lightPen, 18, 1, 18, 18)
+                g.DrawLine(lightPen, 2, 18, 18, 18)
 
             Else
 
-                g.DrawRectangle(b1, b)
+                g.DrawRectangle(darkPen, frame)
 
-                g.DrawLine(b2, 1, 1, 1, 18)
-                g.DrawLine(b2, 1, 1, 18, 1)
+                g.DrawLine(lightPen, 1, 1, 1, 18)
+                g.DrawLine(lightPen, 1, 1, 18, 1)
 
             End If
 
-            b1.Dispose()
-            b2.Dispose()
-            b3.Dispose()
+            darkPen.Dispose()
+            lightPen.Dispose()
+            darkDarkPen.Dispose()
 
         End If
 
