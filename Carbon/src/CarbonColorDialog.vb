@@ -330,14 +330,12 @@ Partial Public Class CarbonColorDialog
 
         If Me._ChangeS = True Then
 
-            Dim valS As Single = Value
-
             Dim c As Color = pnlActualColor.BackColor
 
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
-            HSV.Saturation = CInt(valS * 255)
+            HSV.Saturation = CInt(Value * 255)
 
             ChangeActualColor(ColorConverter.HSVtoColor(HSV))
 
@@ -353,14 +351,12 @@ Partial Public Class CarbonColorDialog
 
         If Me._ChangeL = True Then
 
-            Dim valL As Single = Value
-
             Dim c As Color = pnlActualColor.BackColor
 
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
-            HSV.Value = CInt(valL * 255)
+            HSV.Value = CInt(Value * 255)
 
             ChangeActualColor(ColorConverter.HSVtoColor(HSV))
 
@@ -444,12 +440,9 @@ Partial Public Class CarbonColorDialog
 
             Dim stm As System.IO.Stream = asm.GetManifestResourceStream([nameSpace] & "." & FileName)
 
-            Dim bmp As Bitmap
-
             If stm IsNot Nothing Then
 
-                bmp = New Bitmap(stm)
-                Return bmp
+                Return New Bitmap(stm)
 
             End If
 
@@ -570,8 +563,6 @@ Partial Public Class CarbonColorDialog
 
         Try
 
-            Dim actualColor As Color = c
-
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
@@ -594,7 +585,7 @@ Partial Public Class CarbonColorDialog
 
             ' This comes last so that the exact colour replaces whatever the slider handlers
             ' produced from rounded HSV values.
-            Me.ChangeActualColor(actualColor)
+            Me.ChangeActualColor(c)
 
         Catch ex As Exception
         End Try
@@ -616,9 +607,7 @@ Partial Public Class CarbonColorDialog
 
                 ' FromHtml also accepts "#RGB" and colour names. Any text it rejects brings the
                 ' message and puts back the hex of the current colour.
-                Dim cc As Color = Drawing.ColorTranslator.FromHtml(txtHTML.Text)
-
-                Me.ColorChanged(cc)
+                Me.ColorChanged(Drawing.ColorTranslator.FromHtml(txtHTML.Text))
 
             Catch ex As Exception
 

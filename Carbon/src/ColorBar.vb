@@ -216,7 +216,6 @@ Public Class ColorBar
     End Sub
 
     Public Function GetResource(ByVal FileName As String) As System.IO.Stream
-        Dim Str As System.IO.Stream
         Try
             Dim Assem As System.Reflection.Assembly
             ' The resource is looked up in the calling assembly under "Carbon." plus the file
@@ -224,8 +223,7 @@ Public Class ColorBar
             Assem = System.Reflection.Assembly.GetCallingAssembly
             Dim name As String = "Carbon"
             name = name.Replace(" ", "_")
-            Str = Assem.GetManifestResourceStream(name & "." & FileName)
-            Return Str
+            Return Assem.GetManifestResourceStream(name & "." & FileName)
         Catch ex As Exception
 
         End Try

@@ -118,9 +118,8 @@ Public Class ColorConverter
         End If
 
         ' Scale values to standard color range (255)
-        Dim rgbVal As New RGB(CInt(Red * 255), _
+        Return New RGB(CInt(Red * 255), _
                       CInt(Green * 255), CInt(Blue * 255))
-        Return rgbVal
     End Function
 
     ''' <summary>Converts color information from RGB to HSV</summary>
@@ -162,9 +161,8 @@ Public Class ColorConverter
         If Hue < 0 Then Hue += 360
         ' Pure green (0,255,0) gives hue 120 degrees, then 120/360*255 = 85, so (85,255,255).
         ' Converting that back with HSVtoRGB returns (0,255,0).
-        Dim hsvVal As New HSV(CInt((Hue / 360) * 255), _
+        Return New HSV(CInt((Hue / 360) * 255), _
           CInt(Saturation * 255), CInt(Value * 255))
-        Return hsvVal
 
     End Function
 

@@ -384,8 +384,7 @@ Public Class DebugTab
             If s IsNot Nothing Then
                 ' The stream is left open, because a Bitmap read from a stream needs that stream
                 ' for the bitmap's whole lifetime.
-                Dim bmp As New Bitmap(s)
-                Return bmp
+                Return New Bitmap(s)
             End If
         Catch ex As Exception
 

@@ -55,8 +55,7 @@ Public Class DialogBase
     ''' </summary>
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
         Get
-            Dim cp As New CreateParams()
-            cp = MyBase.CreateParams
+            Dim cp As CreateParams = MyBase.CreateParams
             If _ShowShadow Then
                 cp.ClassStyle = cp.ClassStyle Or CS_DROPSHADOW
             End If
