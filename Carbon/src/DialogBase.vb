@@ -147,7 +147,7 @@ Public Class DialogBase
     Protected Sub PaintPanel(ByRef g As Graphics, ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer)
         ' One pixel is taken off the width and height so the pen's outline stays inside the given
         ' area.
-        Dim r As New RectangleF(CSng(x), CSng(y), CSng(width - 1), CSng(height - 1))
+        Dim r As New RectangleF(x, y, width - 1, height - 1)
         Dim path As GraphicsPath = GetRoundedRect(r, 6.0F)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
