@@ -87,7 +87,7 @@ Public Class DebugConsole
 
     Private Sub dockPanel_ActiveContentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dockPanel.ActiveContentChanged
         If dockPanel.ActiveContent Is Nothing Then Exit Sub
-        Dim tmp As DebugTab = dockPanel.ActiveContent
-        tmp.FocusTextArea()
+        Dim activeTab As DebugTab = dockPanel.ActiveContent
+        activeTab.FocusTextArea()
     End Sub
 End Class

@@ -739,9 +739,9 @@ Public Class DebugTab
         If d.ShowDialog = DialogResult.OK Then
 
             Try
-                Using objReader As New System.IO.StreamWriter(d.FileName)
-                    objReader.Write(_TextArea.Text)
-                    objReader.Close()
+                Using writer As New System.IO.StreamWriter(d.FileName)
+                    writer.Write(_TextArea.Text)
+                    writer.Close()
                 End Using
             Catch ex As Exception
                 MsgBox("There was an error saving the debug buffer to file.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Evrevo Debug Console")
