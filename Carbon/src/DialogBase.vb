@@ -71,14 +71,14 @@ Public Class DialogBase
         ' The panel keeps a 10 pixel margin left and right and leaves 67 pixels for the header and
         ' lower area. With the 292 by 266 client size this is 272 by 199 at (10,32).
         PaintPanel(e.Graphics, 10, 32, ClientSize.Width - 20, ClientSize.Height - 22 - 20 - 25)
-        Dim _HeaderTextBrush As Brush = New SolidBrush(Color.White)
-        Dim _HeaderFont As Font = New Font("Tahoma", 8, FontStyle.Bold)
+        Dim headerTextBrush As Brush = New SolidBrush(Color.White)
+        Dim headerFont As Font = New Font("Tahoma", 8, FontStyle.Bold)
         e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
         e.Graphics.TextContrast = 0
-        e.Graphics.DrawString(Me.Text, _HeaderFont, _HeaderTextBrush, 8, 4)
+        e.Graphics.DrawString(Me.Text, headerFont, headerTextBrush, 8, 4)
 
-        _HeaderTextBrush.Dispose() : _HeaderTextBrush = Nothing
-        _HeaderFont.Dispose() : _HeaderFont = Nothing
+        headerTextBrush.Dispose() : headerTextBrush = Nothing
+        headerFont.Dispose() : headerFont = Nothing
 
         ' The Paint handlers run last, so they draw over the custom background.
         MyBase.OnPaint(e)
