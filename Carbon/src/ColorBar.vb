@@ -94,8 +94,8 @@ Public Class ColorBar
 
     Private Shared Function DrawMultiGradientBitmap() As Bitmap
         Dim X As Integer
-        Dim Temp As Integer
-        Temp = 255
+        Dim Full As Integer
+        Full = 255
         ' The loop index is both the row and the low component of each stop. Row 10 starts at
         ' (255,10,10).
         Dim Image As New Bitmap(199, 16)
@@ -107,13 +107,13 @@ Public Class ColorBar
                 ' Angle 0 makes the gradient horizontal; the Blue and Red end colors are replaced
                 ' by InterpolationColors.
                 Using Brush As New Drawing2D.LinearGradientBrush(Rec, Color.Blue, Color.Red, 0.0F)
-                    Dim Colors() As Color = {Color.FromArgb(Temp, X, X), _
-                    Color.FromArgb(Temp, Temp, X), _
-                    Color.FromArgb(X, Temp, X), _
-                    Color.FromArgb(X, Temp, Temp), _
-                    Color.FromArgb(X, X, Temp), _
-                    Color.FromArgb(Temp, X, Temp), _
-                    Color.FromArgb(Temp, X, X)}
+                    Dim Colors() As Color = {Color.FromArgb(Full, X, X), _
+                    Color.FromArgb(Full, Full, X), _
+                    Color.FromArgb(X, Full, X), _
+                    Color.FromArgb(X, Full, Full), _
+                    Color.FromArgb(X, X, Full), _
+                    Color.FromArgb(Full, X, Full), _
+                    Color.FromArgb(Full, X, X)}
                     ' Same stops as ColorTrackBar so hues line up. Red at both ends lets the hue
                     ' wrap.
                     Dim Positions() As Single = {0.0F, 0.1667F, 0.3372F, _
