@@ -185,7 +185,7 @@ Public Class DebugTab
         _TextArea.TabIndex = 0
         Me.Controls.Add(_TextArea)
 
-        AddHandler Me.Click, AddressOf LabelClick
+        AddHandler Me.Click, AddressOf DebugTab_Click
 
         _Pen = New System.Drawing.Pen(SystemColors.ControlDark)
         _LightPen = New System.Drawing.Pen(SystemColors.ControlLightLight)
@@ -604,7 +604,7 @@ Public Class DebugTab
 
     End Sub
 
-    Private Sub LabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DebugTab_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         sender.Focus()
     End Sub
 
