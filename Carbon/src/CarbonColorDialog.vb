@@ -205,15 +205,15 @@ Partial Public Class CarbonColorDialog
         ' The monochrome image is what shows while the pointer is elsewhere.
         picSystemDialog.Image = _SystemDialogImageBW
 
-        Dim tt As New ToolTip()
-        tt.Active = True
-        tt.ShowAlways = True
-        tt.SetToolTip(pnlActualColor, "Actual Color")
+        Dim ttActual As New ToolTip()
+        ttActual.Active = True
+        ttActual.ShowAlways = True
+        ttActual.SetToolTip(pnlActualColor, "Actual Color")
 
-        Dim tt2 As New ToolTip()
-        tt2.Active = True
-        tt2.ShowAlways = True
-        tt2.SetToolTip(pnlBaseColor, "Base Color")
+        Dim ttBase As New ToolTip()
+        ttBase.Active = True
+        ttBase.ShowAlways = True
+        ttBase.SetToolTip(pnlBaseColor, "Base Color")
 
         Me._ttHtml = New ToolTip()
         _ttHtml.Active = True
