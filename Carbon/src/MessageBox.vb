@@ -120,17 +120,17 @@ Public Class MessageBox
         ' button row clear.
         PaintPanel(e.Graphics, 10, 32, Me.ClientSize.Width - 20, Me.ClientSize.Height - 22 - 20 - 25)
 
-        Dim sb1 As New System.Drawing.SolidBrush(System.Drawing.Color.White)
-        Dim f As New System.Drawing.Font("Tahoma", 8, System.Drawing.FontStyle.Bold)
+        Dim headerTextBrush As New System.Drawing.SolidBrush(System.Drawing.Color.White)
+        Dim headerFont As New System.Drawing.Font("Tahoma", 8, System.Drawing.FontStyle.Bold)
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit        'so we get ULTRA HIGH QUALITY TEXT DAMMIT!!!
         e.Graphics.TextContrast = 0     'so we get ULTRA HIGH QUALITY TEXT DAMMIT!!!
 
         'white text
-        e.Graphics.DrawString(_Title, f, sb1, 8, 4)
-        sb1.Dispose()
-        sb1 = Nothing
-        f.Dispose()
-        f = Nothing
+        e.Graphics.DrawString(_Title, headerFont, headerTextBrush, 8, 4)
+        headerTextBrush.Dispose()
+        headerTextBrush = Nothing
+        headerFont.Dispose()
+        headerFont = Nothing
 
         Dim sb As New System.Drawing.SolidBrush(System.Drawing.SystemColors.Control)
         ' The same text is drawn twice, 1 px apart, light first and gray on top, for an inset
