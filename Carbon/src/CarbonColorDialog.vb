@@ -137,7 +137,7 @@ Partial Public Class CarbonColorDialog
     ''' face plus icon) and rest (monochrome icon only). The mouse handlers only swap between these
     ''' images.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CarbonColorDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         AddHandler cbColor.ColorSelected, AddressOf ColorBar_ColorSelected
 
@@ -205,15 +205,15 @@ Partial Public Class CarbonColorDialog
         ' The monochrome image is what shows while the pointer is elsewhere.
         picSystemDialog.Image = _SystemDialogImageBW
 
-        Dim tt As New ToolTip()
-        tt.Active = True
-        tt.ShowAlways = True
-        tt.SetToolTip(pnlActualColor, "Actual Color")
+        Dim ttActual As New ToolTip()
+        ttActual.Active = True
+        ttActual.ShowAlways = True
+        ttActual.SetToolTip(pnlActualColor, "Actual Color")
 
-        Dim tt2 As New ToolTip()
-        tt2.Active = True
-        tt2.ShowAlways = True
-        tt2.SetToolTip(pnlBaseColor, "Base Color")
+        Dim ttBase As New ToolTip()
+        ttBase.Active = True
+        ttBase.ShowAlways = True
+        ttBase.SetToolTip(pnlBaseColor, "Base Color")
 
         Me._ttHtml = New ToolTip()
         _ttHtml.Active = True
@@ -330,14 +330,12 @@ Partial Public Class CarbonColorDialog
 
         If Me._ChangeS = True Then
 
-            Dim valS As Single = Value
-
             Dim c As Color = pnlActualColor.BackColor
 
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
-            HSV.Saturation = CInt(valS * 255)
+            HSV.Saturation = CInt(Value * 255)
 
             ChangeActualColor(ColorConverter.HSVtoColor(HSV))
 
@@ -353,14 +351,12 @@ Partial Public Class CarbonColorDialog
 
         If Me._ChangeL = True Then
 
-            Dim valL As Single = Value
-
             Dim c As Color = pnlActualColor.BackColor
 
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
-            HSV.Value = CInt(valL * 255)
+            HSV.Value = CInt(Value * 255)
 
             ChangeActualColor(ColorConverter.HSVtoColor(HSV))
 
@@ -444,12 +440,9 @@ Partial Public Class CarbonColorDialog
 
             Dim stm As System.IO.Stream = asm.GetManifestResourceStream([nameSpace] & "." & FileName)
 
-            Dim bmp As Bitmap
-
             If stm IsNot Nothing Then
 
-                bmp = New Bitmap(stm)
-                Return bmp
+                Return New Bitmap(stm)
 
             End If
 
@@ -521,31 +514,31 @@ Partial Public Class CarbonColorDialog
 
         Else
 
-            Dim b1 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDark), b2 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlLightLight), b3 As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDarkDark)
+            Dim darkPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDark), lightPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlLightLight), darkDarkPen As New System.Drawing.Pen(System.Drawing.SystemColors.ControlDarkDark)
 
-            Dim b As New System.Drawing.Rectangle(0, 0, 19, 19)
+            Dim frame As New System.Drawing.Rectangle(0, 0, 19, 19)
 
             If Pressed = True Then
 
-                g.DrawRectangle(b1, b)
+                g.DrawRectangle(darkPen, frame)
 
                 ' Light lines on the right and bottom make the face look sunk. The other branch
                 ' puts them top and left so it looks raised.
-                g.DrawLine(b2, 18, 1, 18, 18)
-                g.DrawLine(b2, 2, 18, 18, 18)
+                g.DrawLine(lightPen, 18, 1, 18, 18)
+                g.DrawLine(lightPen, 2, 18, 18, 18)
 
             Else
 
-                g.DrawRectangle(b1, b)
+                g.DrawRectangle(darkPen, frame)
 
-                g.DrawLine(b2, 1, 1, 1, 18)
-                g.DrawLine(b2, 1, 1, 18, 1)
+                g.DrawLine(lightPen, 1, 1, 1, 18)
+                g.DrawLine(lightPen, 1, 1, 18, 1)
 
             End If
 
-            b1.Dispose()
-            b2.Dispose()
-            b3.Dispose()
+            darkPen.Dispose()
+            lightPen.Dispose()
+            darkDarkPen.Dispose()
 
         End If
 
@@ -570,8 +563,6 @@ Partial Public Class CarbonColorDialog
 
         Try
 
-            Dim actualColor As Color = c
-
             Dim RGB As New ColorConverter.RGB(c.R, c.G, c.B)
             Dim HSV As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGB)
 
@@ -594,7 +585,7 @@ Partial Public Class CarbonColorDialog
 
             ' This comes last so that the exact colour replaces whatever the slider handlers
             ' produced from rounded HSV values.
-            Me.ChangeActualColor(actualColor)
+            Me.ChangeActualColor(c)
 
         Catch ex As Exception
         End Try
@@ -616,9 +607,7 @@ Partial Public Class CarbonColorDialog
 
                 ' FromHtml also accepts "#RGB" and colour names. Any text it rejects brings the
                 ' message and puts back the hex of the current colour.
-                Dim cc As Color = Drawing.ColorTranslator.FromHtml(txtHTML.Text)
-
-                Me.ColorChanged(cc)
+                Me.ColorChanged(Drawing.ColorTranslator.FromHtml(txtHTML.Text))
 
             Catch ex As Exception
 

@@ -185,7 +185,7 @@ Public Class DebugTab
         _TextArea.TabIndex = 0
         Me.Controls.Add(_TextArea)
 
-        AddHandler Me.Click, AddressOf LabelClick
+        AddHandler Me.Click, AddressOf DebugTab_Click
 
         _Pen = New System.Drawing.Pen(SystemColors.ControlDark)
         _LightPen = New System.Drawing.Pen(SystemColors.ControlLightLight)
@@ -384,8 +384,7 @@ Public Class DebugTab
             If s IsNot Nothing Then
                 ' The stream is left open, because a Bitmap read from a stream needs that stream
                 ' for the bitmap's whole lifetime.
-                Dim bmp As New Bitmap(s)
-                Return bmp
+                Return New Bitmap(s)
             End If
         Catch ex As Exception
 
@@ -605,7 +604,7 @@ Public Class DebugTab
 
     End Sub
 
-    Private Sub LabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DebugTab_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         sender.Focus()
     End Sub
 
@@ -740,9 +739,9 @@ Public Class DebugTab
         If d.ShowDialog = DialogResult.OK Then
 
             Try
-                Using objReader As New System.IO.StreamWriter(d.FileName)
-                    objReader.Write(_TextArea.Text)
-                    objReader.Close()
+                Using writer As New System.IO.StreamWriter(d.FileName)
+                    writer.Write(_TextArea.Text)
+                    writer.Close()
                 End Using
             Catch ex As Exception
                 MsgBox("There was an error saving the debug buffer to file.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Evrevo Debug Console")

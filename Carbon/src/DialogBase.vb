@@ -55,8 +55,7 @@ Public Class DialogBase
     ''' </summary>
     Protected Overrides ReadOnly Property CreateParams() As CreateParams
         Get
-            Dim cp As New CreateParams()
-            cp = MyBase.CreateParams
+            Dim cp As CreateParams = MyBase.CreateParams
             If _ShowShadow Then
                 cp.ClassStyle = cp.ClassStyle Or CS_DROPSHADOW
             End If
@@ -72,14 +71,14 @@ Public Class DialogBase
         ' The panel keeps a 10 pixel margin left and right and leaves 67 pixels for the header and
         ' lower area. With the 292 by 266 client size this is 272 by 199 at (10,32).
         PaintPanel(e.Graphics, 10, 32, ClientSize.Width - 20, ClientSize.Height - 22 - 20 - 25)
-        Dim _HeaderTextBrush As Brush = New SolidBrush(Color.White)
-        Dim _HeaderFont As Font = New Font("Tahoma", 8, FontStyle.Bold)
+        Dim headerTextBrush As Brush = New SolidBrush(Color.White)
+        Dim headerFont As Font = New Font("Tahoma", 8, FontStyle.Bold)
         e.Graphics.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
         e.Graphics.TextContrast = 0
-        e.Graphics.DrawString(Me.Text, _HeaderFont, _HeaderTextBrush, 8, 4)
+        e.Graphics.DrawString(Me.Text, headerFont, headerTextBrush, 8, 4)
 
-        _HeaderTextBrush.Dispose() : _HeaderTextBrush = Nothing
-        _HeaderFont.Dispose() : _HeaderFont = Nothing
+        headerTextBrush.Dispose() : headerTextBrush = Nothing
+        headerFont.Dispose() : headerFont = Nothing
 
         ' The Paint handlers run last, so they draw over the custom background.
         MyBase.OnPaint(e)
@@ -148,7 +147,7 @@ Public Class DialogBase
     Protected Sub PaintPanel(ByRef g As Graphics, ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer)
         ' One pixel is taken off the width and height so the pen's outline stays inside the given
         ' area.
-        Dim r As New RectangleF(CSng(x), CSng(y), CSng(width - 1), CSng(height - 1))
+        Dim r As New RectangleF(x, y, width - 1, height - 1)
         Dim path As GraphicsPath = GetRoundedRect(r, 6.0F)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
