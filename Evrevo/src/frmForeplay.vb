@@ -239,13 +239,13 @@ Public Class frmForeplay
         ' file's own size, while drawing always scales to 281x268. Example: with 3840x1080 bounds
         ' and a 281x268 logo, CInt rounds 1779.5 to even, giving (1780, 406).
         If _ForeplayUseLogo Then
-            Dim tmpp2 As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
-            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim tmp2 As Image = Image.FromStream(tmpp2_fs)
-            g.DrawImage(tmp2, CInt((_Bounds.Width - tmp2.Width) / 2), CInt((_Bounds.Height - tmp2.Height) / 2), 281, 268)
-            tmp2.Dispose()
-            tmp2 = Nothing
-            tmpp2_fs.Close()
+            Dim logoPath As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
+            Dim logoStream As New IO.FileStream(logoPath, IO.FileMode.Open, IO.FileAccess.Read)
+            Dim logo As Image = Image.FromStream(logoStream)
+            g.DrawImage(logo, CInt((_Bounds.Width - logo.Width) / 2), CInt((_Bounds.Height - logo.Height) / 2), 281, 268)
+            logo.Dispose()
+            logo = Nothing
+            logoStream.Close()
         End If
 
         g.Dispose()
