@@ -337,9 +337,9 @@ Public Class frmForeplay
             ' Example: opacity 30 gives 0.7 * 255 = 178.5, which CByte rounds to even, 178. Values
             ' outside 0 to 100 overflow CByte.
             SetLayeredWindowAttributes(Me.Handle.ToInt32, 0, CByte(((100 - _ForeplayOpacity) / 100) * 255), LWA_ALPHA)
-            Dim hCusor As Integer
-            hCusor = LoadCursor(0, IDC_ARROW)
-            SetCursor(hCusor)
+            Dim hCursor As Integer
+            hCursor = LoadCursor(0, IDC_ARROW)
+            SetCursor(hCursor)
         End If
         SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 0, 0, SWP_SHOWWINDOW Or SWP_NOMOVE Or SWP_NOSIZE)
     End Sub
