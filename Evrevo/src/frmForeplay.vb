@@ -125,7 +125,7 @@ Public Class frmForeplay
         Dim cp As New System.Windows.Forms.CreateParams()
 
         cp.ClassStyle = CS_DBLCLKS
-        cp.Style = CInt(WS_POPUP Or WS_CLIPCHILDREN Or WS_CLIPSIBLINGS)
+        cp.Style = WS_POPUP Or WS_CLIPCHILDREN Or WS_CLIPSIBLINGS
 
         ' WS_EX_LAYERED is required for SetLayeredWindowAttributes to apply alpha.
         ' WS_EX_TOOLWINDOW keeps the window off the taskbar.
