@@ -301,13 +301,13 @@ Public Class frmForeplay
     ''' <summary>
     ''' Source and destination rectangles are the same size, so the slice is copied unscaled.
     ''' </summary>
-    Private Function DrawCacheImageSlice(ByRef g As Graphics, ByRef oImg As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer)
+    Private Sub DrawCacheImageSlice(ByRef g As Graphics, ByRef oImg As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer)
         Dim DstRect As New Rectangle(x, y, width, height)
 
         g.DrawImage(oImg, DstRect, srcX, srcY, width, height, GraphicsUnit.Pixel)
 
         DstRect = Nothing
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Releases only the bitmap and leaves the window handle in place. Clearing _Bg makes the next
