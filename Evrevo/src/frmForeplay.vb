@@ -125,7 +125,7 @@ Public Class frmForeplay
         Dim cp As New System.Windows.Forms.CreateParams()
 
         cp.ClassStyle = CS_DBLCLKS
-        cp.Style = CInt(WS_POPUP Or WS_CLIPCHILDREN Or WS_CLIPSIBLINGS)
+        cp.Style = WS_POPUP Or WS_CLIPCHILDREN Or WS_CLIPSIBLINGS
 
         ' WS_EX_LAYERED is required for SetLayeredWindowAttributes to apply alpha.
         ' WS_EX_TOOLWINDOW keeps the window off the taskbar.
@@ -239,13 +239,13 @@ Public Class frmForeplay
         ' file's own size, while drawing always scales to 281x268. Example: with 3840x1080 bounds
         ' and a 281x268 logo, CInt rounds 1779.5 to even, giving (1780, 406).
         If _ForeplayUseLogo Then
-            Dim tmpp2 As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
-            Dim tmpp2_fs As New IO.FileStream(tmpp2, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim tmp2 As Image = Image.FromStream(tmpp2_fs)
-            g.DrawImage(tmp2, CInt((_Bounds.Width - tmp2.Width) / 2), CInt((_Bounds.Height - tmp2.Height) / 2), 281, 268)
-            tmp2.Dispose()
-            tmp2 = Nothing
-            tmpp2_fs.Close()
+            Dim logoPath As String = IO.Path.GetDirectoryName(Application.ExecutablePath) & "\resources\foreplay.logo.png"
+            Dim logoStream As New IO.FileStream(logoPath, IO.FileMode.Open, IO.FileAccess.Read)
+            Dim logo As Image = Image.FromStream(logoStream)
+            g.DrawImage(logo, CInt((_Bounds.Width - logo.Width) / 2), CInt((_Bounds.Height - logo.Height) / 2), 281, 268)
+            logo.Dispose()
+            logo = Nothing
+            logoStream.Close()
         End If
 
         g.Dispose()
@@ -301,13 +301,13 @@ Public Class frmForeplay
     ''' <summary>
     ''' Source and destination rectangles are the same size, so the slice is copied unscaled.
     ''' </summary>
-    Private Function DrawCacheImageSlice(ByRef g As Graphics, ByRef oImg As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer)
+    Private Sub DrawCacheImageSlice(ByRef g As Graphics, ByRef oImg As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer)
         Dim DstRect As New Rectangle(x, y, width, height)
 
         g.DrawImage(oImg, DstRect, srcX, srcY, width, height, GraphicsUnit.Pixel)
 
         DstRect = Nothing
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Releases only the bitmap and leaves the window handle in place. Clearing _Bg makes the next
@@ -337,9 +337,9 @@ Public Class frmForeplay
             ' Example: opacity 30 gives 0.7 * 255 = 178.5, which CByte rounds to even, 178. Values
             ' outside 0 to 100 overflow CByte.
             SetLayeredWindowAttributes(Me.Handle.ToInt32, 0, CByte(((100 - _ForeplayOpacity) / 100) * 255), LWA_ALPHA)
-            Dim hCusor As Integer
-            hCusor = LoadCursor(0, IDC_ARROW)
-            SetCursor(hCusor)
+            Dim hCursor As Integer
+            hCursor = LoadCursor(0, IDC_ARROW)
+            SetCursor(hCursor)
         End If
         SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 0, 0, SWP_SHOWWINDOW Or SWP_NOMOVE Or SWP_NOSIZE)
     End Sub
