@@ -171,7 +171,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -208,7 +208,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -241,7 +241,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -274,7 +274,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -307,7 +307,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -343,7 +343,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -376,7 +376,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -413,7 +413,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -446,7 +446,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -479,7 +479,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
