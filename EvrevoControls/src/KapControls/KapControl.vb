@@ -1105,7 +1105,7 @@ Public Class KapControl
 #Region " Legacy Graphics Functions "
 
     ''' <summary>
-    ''' Draws at the buffer origin at the image's own pixel size, because dblDestX and dblDestY stay
+    ''' Draws at the buffer origin at the image's own pixel size, because intDestX and intDestY stay
     ''' 0. StretchImages is not consulted, and anything beyond the buffer's Width and Height is cut
     ''' off.
     ''' </summary>
@@ -1113,15 +1113,15 @@ Public Class KapControl
                                  ByVal g As System.Drawing.Graphics, _
                                  ByVal name As String) As Boolean
 
-        Dim dblDestX As Integer
+        Dim intDestX As Integer
 
-        Dim dblDestY As Integer
+        Dim intDestY As Integer
 
         If Not image Is Nothing Then
 
             Try
                 g.DrawImage(image, _
-                             New Rectangle(dblDestX, dblDestY, image.Width, image.Height), _
+                             New Rectangle(intDestX, intDestY, image.Width, image.Height), _
                              0, 0, _
                              image.Width, _
                              image.Height, _
