@@ -962,9 +962,9 @@ Public Class KapControl
                         ' image still Nothing.
                         ' The response is closed once read, so the connection is free again; the
                         ' bitmap is a copy, as an image read from a stream needs that stream open.
-                        Dim o As Net.WebRequest = System.Net.WebRequest.Create(imageFilePath)
-                        Using r As Net.WebResponse = o.GetResponse(), i As System.Drawing.Image = System.Drawing.Image.FromStream(r.GetResponseStream)
-                            image = New Bitmap(i)
+                        Dim request As Net.WebRequest = System.Net.WebRequest.Create(imageFilePath)
+                        Using response As Net.WebResponse = request.GetResponse(), downloaded As System.Drawing.Image = System.Drawing.Image.FromStream(response.GetResponseStream)
+                            image = New Bitmap(downloaded)
                         End Using
                     Catch ex As Exception
                     End Try
@@ -1009,15 +1009,15 @@ Public Class KapControl
             End If
         Else
             ' Retrieve the filename and load in the image
-            Dim s As String = Me.GetImageFileName(imageName)
-            If Not s Is Nothing Then
-                Dim i As System.Drawing.Bitmap = Nothing
+            Dim fileName As String = Me.GetImageFileName(imageName)
+            If Not fileName Is Nothing Then
+                Dim image As System.Drawing.Bitmap = Nothing
                 Try
-                    i = System.Drawing.Image.FromFile(s)
+                    image = System.Drawing.Image.FromFile(fileName)
                 Catch ex As Exception
                 End Try
-                If Not i Is Nothing Then
-                    Return i
+                If Not image Is Nothing Then
+                    Return image
                 Else
                     Return Nothing
                 End If
