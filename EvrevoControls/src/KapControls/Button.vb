@@ -24,33 +24,25 @@ Public Class Button
 
     Public ReadOnly Property UpColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Up"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Up"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 
     Public ReadOnly Property OverColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Over"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Over"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 
     Public ReadOnly Property DownColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Down"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Down"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 
     Public ReadOnly Property DisabledColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Disabled"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Disabled"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 

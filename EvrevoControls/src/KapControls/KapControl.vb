@@ -861,8 +861,7 @@ Public Class KapControl
     Public ReadOnly Property ImageColor() As Color ' As Field
         Get
             If Me._colours.Contains("Image") Then
-                Dim c As Color = Me._colours.Item("Image")
-                Return IIf(Not c Is Nothing, c, Nothing)
+                Return Me._colours.Item("Image")
             Else
                 Return Nothing
             End If

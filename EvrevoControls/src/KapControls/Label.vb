@@ -188,9 +188,7 @@ Public Class Label
 
     Public ReadOnly Property BackgroundColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Background"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Background"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 
@@ -211,9 +209,7 @@ Public Class Label
 
     Public ReadOnly Property ForegroundColor() As Evrevo_Controls.KapControls.Color
         Get
-            Dim _returnColour As Evrevo_Controls.KapControls.Color
-            _returnColour = CType(_colours.Item("Foreground"), Evrevo_Controls.KapControls.Color)
-            Return IIf(_returnColour Is Nothing, Nothing, _returnColour)
+            Return CType(_colours.Item("Foreground"), Evrevo_Controls.KapControls.Color)
         End Get
     End Property
 
