@@ -50,9 +50,6 @@ Public Class KControlManager
         ' Store the widget
         _widget = widgetForm
 
-        ' Create a mutex object used during drawing cycle
-        Dim mutex As New Object
-
         ' Create the control manager graphics object
         oGraphics = New CGraphics(controlBitmap)
 
