@@ -50,9 +50,6 @@ Public Class KControlManager
         ' Store the widget
         _widget = widgetForm
 
-        ' Create a mutex object used during drawing cycle
-        Dim mutex As New Object
-
         ' Create the control manager graphics object
         oGraphics = New CGraphics(controlBitmap)
 
@@ -171,7 +168,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -208,7 +205,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -241,7 +238,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -274,7 +271,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -307,7 +304,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -343,7 +340,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -376,7 +373,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -413,7 +410,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -446,7 +443,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -479,7 +476,7 @@ Public Class KControlManager
             End If
 
             ' Increment the counter
-            Math.Min(Threading.Interlocked.Increment(i), i - 1)
+            i += 1
 
         End While
 
@@ -861,8 +858,7 @@ Public Class KapControl
     Public ReadOnly Property ImageColor() As Color ' As Field
         Get
             If Me._colours.Contains("Image") Then
-                Dim c As Color = Me._colours.Item("Image")
-                Return IIf(Not c Is Nothing, c, Nothing)
+                Return Me._colours.Item("Image")
             Else
                 Return Nothing
             End If
@@ -962,9 +958,9 @@ Public Class KapControl
                         ' image still Nothing.
                         ' The response is closed once read, so the connection is free again; the
                         ' bitmap is a copy, as an image read from a stream needs that stream open.
-                        Dim o As Net.WebRequest = System.Net.WebRequest.Create(imageFilePath)
-                        Using r As Net.WebResponse = o.GetResponse(), i As System.Drawing.Image = System.Drawing.Image.FromStream(r.GetResponseStream)
-                            image = New Bitmap(i)
+                        Dim request As Net.WebRequest = System.Net.WebRequest.Create(imageFilePath)
+                        Using response As Net.WebResponse = request.GetResponse(), downloaded As System.Drawing.Image = System.Drawing.Image.FromStream(response.GetResponseStream)
+                            image = New Bitmap(downloaded)
                         End Using
                     Catch ex As Exception
                     End Try
@@ -1009,15 +1005,15 @@ Public Class KapControl
             End If
         Else
             ' Retrieve the filename and load in the image
-            Dim s As String = Me.GetImageFileName(imageName)
-            If Not s Is Nothing Then
-                Dim i As System.Drawing.Bitmap = Nothing
+            Dim fileName As String = Me.GetImageFileName(imageName)
+            If Not fileName Is Nothing Then
+                Dim image As System.Drawing.Bitmap = Nothing
                 Try
-                    i = System.Drawing.Image.FromFile(s)
+                    image = System.Drawing.Image.FromFile(fileName)
                 Catch ex As Exception
                 End Try
-                If Not i Is Nothing Then
-                    Return i
+                If Not image Is Nothing Then
+                    Return image
                 Else
                     Return Nothing
                 End If
@@ -1105,7 +1101,7 @@ Public Class KapControl
 #Region " Legacy Graphics Functions "
 
     ''' <summary>
-    ''' Draws at the buffer origin at the image's own pixel size, because dblDestX and dblDestY stay
+    ''' Draws at the buffer origin at the image's own pixel size, because intDestX and intDestY stay
     ''' 0. StretchImages is not consulted, and anything beyond the buffer's Width and Height is cut
     ''' off.
     ''' </summary>
@@ -1113,15 +1109,15 @@ Public Class KapControl
                                  ByVal g As System.Drawing.Graphics, _
                                  ByVal name As String) As Boolean
 
-        Dim dblDestX As Integer
+        Dim intDestX As Integer
 
-        Dim dblDestY As Integer
+        Dim intDestY As Integer
 
         If Not image Is Nothing Then
 
             Try
                 g.DrawImage(image, _
-                             New Rectangle(dblDestX, dblDestY, image.Width, image.Height), _
+                             New Rectangle(intDestX, intDestY, image.Width, image.Height), _
                              0, 0, _
                              image.Width, _
                              image.Height, _
