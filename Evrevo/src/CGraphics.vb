@@ -15,7 +15,7 @@ Public Class CGraphics
     Private _Container As System.Drawing.Drawing2D.GraphicsContainer
 #End Region
 
-#Region "String drxawing"
+#Region "String drawing"
     Private _StringFormat As New System.Drawing.StringFormat
     Private _StringAlign As Integer
     Public StringShadow As Boolean
