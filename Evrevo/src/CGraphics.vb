@@ -319,9 +319,6 @@ Public Class CGraphics
     Public Sub DrawImage(ByVal img As Object, ByVal x As Integer, ByVal y As Integer, Optional ByVal a As Object = Nothing, Optional ByVal b As Object = Nothing, Optional ByVal srcwidth As Object = Nothing, Optional ByVal srcheight As Object = Nothing, Optional ByVal maxwidth As Object = Nothing, Optional ByVal maxheight As Object = Nothing)
         If img Is Nothing Then Exit Sub
 
-        x = x
-        y = y
-
         ' Draw tiled if they want to scale
         If Not maxheight Is Nothing And Not maxwidth Is Nothing And Not srcheight Is Nothing And Not srcwidth Is Nothing And Not a Is Nothing And Not b Is Nothing Then
 
@@ -498,9 +495,6 @@ Public Class CGraphics
 
         ' This holds the colour to draw
         Dim sBrush As System.Drawing.SolidBrush
-
-        Dim px As Integer = x
-        Dim py As Integer = y
 
         ' Setup the font and brush
         sBrush = New System.Drawing.SolidBrush(Color.FromArgb(StringHaloOpacity, Brush.Brush.Color.R, Brush.Brush.Color.G, Brush.Brush.Color.B))
