@@ -398,7 +398,7 @@ Public Class CGraphics
                 End If
                 ' Each tile crops the source at (cx, cy) to width2 × height2, so edge tiles are
                 ' cut off rather than squeezed.
-                DrawImage(image, x + (b - 1) * maxwidth, y + (a - 1) * maxheight, CInt(cx), CInt(cy), CInt(width2), CInt(height2))
+                DrawImage(image, x + (b - 1) * maxwidth, y + (a - 1) * maxheight, cx, cy, width2, height2)
             Next
         Next
     End Sub
