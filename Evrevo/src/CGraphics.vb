@@ -376,29 +376,29 @@ Public Class CGraphics
         End If
     End Sub
 
-    Private Sub DrawImageTiled(ByRef image As Object, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal width As Integer, ByVal height As Integer, ByVal maxwidth As Integer, ByVal maxheight As Integer)
+    Private Sub DrawImageTiled(ByRef image As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer, ByVal tileWidth As Integer, ByVal tileHeight As Integer)
         Dim width2, height2, i, j, a, b As Integer
         ' The column count rounds up. For a 250 wide area with 100 wide tiles that is 3 columns,
         ' and the last is 50 wide. A tile size of zero raises DivideByZeroException.
-        j = width \ maxwidth
-        If width Mod maxwidth > 0 Then j = j + 1
-        i = height \ maxheight
-        If height Mod maxheight > 0 Then i = i + 1
+        j = width \ tileWidth
+        If width Mod tileWidth > 0 Then j = j + 1
+        i = height \ tileHeight
+        If height Mod tileHeight > 0 Then i = i + 1
         For a = 1 To i
             For b = 1 To j
-                If (b - 1) * maxwidth + maxwidth > width Then
-                    width2 = width - (b - 1) * maxwidth
+                If (b - 1) * tileWidth + tileWidth > width Then
+                    width2 = width - (b - 1) * tileWidth
                 Else
-                    width2 = maxwidth
+                    width2 = tileWidth
                 End If
-                If (a - 1) * maxheight + maxheight > height Then
-                    height2 = height - (a - 1) * maxheight
+                If (a - 1) * tileHeight + tileHeight > height Then
+                    height2 = height - (a - 1) * tileHeight
                 Else
-                    height2 = maxheight
+                    height2 = tileHeight
                 End If
-                ' Each tile crops the source at (cx, cy) to width2 × height2, so edge tiles are
+                ' Each tile crops the source at (srcX, srcY) to width2 × height2, so edge tiles are
                 ' cut off rather than squeezed.
-                DrawImage(image, x + (b - 1) * maxwidth, y + (a - 1) * maxheight, cx, cy, width2, height2)
+                DrawImage(image, x + (b - 1) * tileWidth, y + (a - 1) * tileHeight, srcX, srcY, width2, height2)
             Next
         Next
     End Sub
