@@ -668,8 +668,7 @@ Public Class CGraphics
         Dim sizeF As New SizeF(diameter, diameter)
         Dim arc As New RectangleF(BaseRect.Location, sizeF)
 
-        Dim path As Drawing2D.GraphicsPath = gp
-        With path
+        With gp
             ' The corners are added clockwise, starting top left, and CloseFigure joins them with
             ' straight edges.
             .AddArc(arc, 180, 90)
