@@ -206,10 +206,10 @@ Public Class CLanguage
     Private Sub GetString(ByVal szNode As String, ByRef szValue As String)
         Dim strPath As New StringBuilder
         strPath.Append("language/") : strPath.Append(szNode)
-        Dim TempStr As String = (_File.GetSettingNode(strPath.ToString()))
+        Dim szText As String = _File.GetSettingNode(strPath.ToString())
         strPath = Nothing
-        If Not TempStr = "" Then
-            szValue = TempStr
+        If Not szText = "" Then
+            szValue = szText
         End If
     End Sub
 
