@@ -259,11 +259,9 @@ Public Class CSettings
         Try
             If Children = True Then
                 Dim oParentNode As XmlNode = oXmlDoc.SelectSingleNode(Path)
-                Dim oNodeList As XmlNodeList = oParentNode.ChildNodes
-                Return oNodeList
+                Return oParentNode.ChildNodes
             Else
-                Dim oNodeList As XmlNodeList = oXmlDoc.SelectNodes(Path)
-                Return oNodeList
+                Return oXmlDoc.SelectNodes(Path)
             End If
         Catch ex As Exception
             Return Nothing
