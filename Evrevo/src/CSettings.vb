@@ -517,14 +517,14 @@ Public Class CSettings
     ''' <remarks></remarks>
     Public Function CreateAttributeOnNode(ByVal szName As String, ByRef mNode As XmlNode, Optional ByVal szVal As String = "") As Boolean
         Try
-            Dim oTempAttrib As XmlAttribute = oXmlDoc.CreateAttribute(szName)
-            oTempAttrib.Value = szVal
+            Dim oNewAttrib As XmlAttribute = oXmlDoc.CreateAttribute(szName)
+            oNewAttrib.Value = szVal
             ' mNode must be an element belonging to oXmlDoc. The shared oNode is left pointing at
             ' it.
             oNode = mNode
-            oNode.Attributes.Append(oTempAttrib)
+            oNode.Attributes.Append(oNewAttrib)
             oXmlDoc.Save(szXmlDoc)
-            oTempAttrib = Nothing
+            oNewAttrib = Nothing
             CreateAttributeOnNode = True
             oXmlDoc.Save(szXmlDoc)
             Return True
