@@ -164,24 +164,24 @@ Public Class CSettings
             ' text is not used, so Path itself must name the wanted nodes, e.g. "settings/widget"
             ' rather than "settings" plus "widget".
             Dim sNodeList As New CSettings.NodeList
-            Dim NewNode As XmlNode
+            Dim ListNode As XmlNode
             If ChildNodeName = String.Empty Then
-                NewNode = oXmlDoc.SelectSingleNode(Path)
-                Dim nList As XmlNodeList = NewNode.ChildNodes
-                For Each NewNode In nList
+                ListNode = oXmlDoc.SelectSingleNode(Path)
+                Dim nList As XmlNodeList = ListNode.ChildNodes
+                For Each ListNode In nList
                     ' Comments and whitespace-only nodes are skipped. Text, CDATA and
                     ' significant-whitespace children are still added.
-                    If Not NewNode.NodeType = XmlNodeType.Comment And Not NewNode.NodeType = XmlNodeType.Whitespace Then
+                    If Not ListNode.NodeType = XmlNodeType.Comment And Not ListNode.NodeType = XmlNodeType.Whitespace Then
                         'Whitespace is added for the updating of settings files...
-                        sNodeList.Add(NewNode)
+                        sNodeList.Add(ListNode)
                     End If
                 Next
             Else
                 ' This branch does no filtering; whatever the XPath matches is added, attributes
                 ' included.
                 Dim nList As XmlNodeList = oXmlDoc.SelectNodes(Path)
-                For Each NewNode In nList
-                    sNodeList.Add(NewNode)
+                For Each ListNode In nList
+                    sNodeList.Add(ListNode)
                 Next
             End If
 
