@@ -113,10 +113,8 @@ Public Class VSAEngine
             ' This is the name for the WidgetScript Module. 
             Dim str As New System.Text.StringBuilder
             Dim guid As System.Guid = System.Guid.NewGuid
-            Dim s As Object
-            s = guid.ToString
             str.Append("evrevo://")
-            str.Append(s)
+            str.Append(guid.ToString)
             rootMoniker = str.ToString
             str = Nothing
 
