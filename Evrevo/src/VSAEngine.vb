@@ -55,14 +55,12 @@ Public Class VSAEngine
 
         Dim str As String
         Dim info As IO.FileInfo
-        Dim e As Exception
         If Not _Assemblies Is Nothing Then
             For Each str In _Assemblies
                 info = New IO.FileInfo(_AppPath & "/" & str)
                 Try
                     If info.Exists Then info.Delete()
                 Catch ex As Exception
-                    e = ex
                 End Try
             Next
         End If
@@ -158,7 +156,6 @@ Public Class VSAEngine
             End If
             itemToAdd = CType(_Engine.Items.CreateItem(RefName, VsaItemType.Reference, VsaItemFlag.None), VsaReferenceItem)
             If bSystemFile Then
-                Dim info As New IO.FileInfo(RefName)
                 Try
                     dll.CopyTo(_AppPath & "\" & dll.Name)
                     _Assemblies.Add(dll.Name)
