@@ -53,11 +53,11 @@ Public Class VSAEngine
         _Engine.Close()
         _Engine = Nothing
 
-        Dim str As String
+        Dim szAssembly As String
         Dim info As IO.FileInfo
         If Not _Assemblies Is Nothing Then
-            For Each str In _Assemblies
-                info = New IO.FileInfo(_AppPath & "/" & str)
+            For Each szAssembly In _Assemblies
+                info = New IO.FileInfo(_AppPath & "/" & szAssembly)
                 Try
                     If info.Exists Then info.Delete()
                 Catch ex As Exception
