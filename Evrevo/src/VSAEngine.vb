@@ -221,9 +221,9 @@ Public Class VSAEngine
         Dim pos As Integer
         Dim referenceKey As String
         Dim commentKey As String
-        Dim r As String
-        Dim s As String
-        Dim st As String
+        Dim header As String
+        Dim reference As String
+        Dim line As String
         Select Case _Language.ToLower
             Case "jscript.net"
                 pos = Script.IndexOf("module widgetscript")
@@ -234,27 +234,27 @@ Public Class VSAEngine
                 referenceKey = "Imports"
                 commentKey = "' "
         End Select
-        r = Script.Substring(0, Math.Max(pos, 0))
-        Dim referenceLines() As String = r.Split(CType(vbCr, Char))
+        header = Script.Substring(0, Math.Max(pos, 0))
+        Dim referenceLines() As String = header.Split(CType(vbCr, Char))
         Dim i As Integer
         For i = 0 To referenceLines.Length - 1
-            s = referenceLines(i)
-            s = s.Replace(vbCr, String.Empty)
-            s = s.Replace(vbLf, String.Empty)
-            s = s.Replace(vbCrLf, String.Empty)
-            st = s
-            If s.IndexOf(referenceKey) >= 0 Then
-                s = s.Replace(referenceKey, String.Empty)
-                s = s.Trim()
-                s = s.TrimStart()
-                If s.Length > 0 AndAlso s.Substring(0, 1) = " " Then
-                    s = s.Substring(1, s.Length - 1)
+            reference = referenceLines(i)
+            reference = reference.Replace(vbCr, String.Empty)
+            reference = reference.Replace(vbLf, String.Empty)
+            reference = reference.Replace(vbCrLf, String.Empty)
+            line = reference
+            If reference.IndexOf(referenceKey) >= 0 Then
+                reference = reference.Replace(referenceKey, String.Empty)
+                reference = reference.Trim()
+                reference = reference.TrimStart()
+                If reference.Length > 0 AndAlso reference.Substring(0, 1) = " " Then
+                    reference = reference.Substring(1, reference.Length - 1)
                 End If
-                s = s.Replace("#WidgetPath#", _WidgetPath)
-                AddReference(s)
-                If st.IndexOf("WidgetPath") > 0 Then
-                    Dim idx As Integer = Script.IndexOf(st)
-                    Script = Script.Remove(idx, st.Length)
+                reference = reference.Replace("#WidgetPath#", _WidgetPath)
+                AddReference(reference)
+                If line.IndexOf("WidgetPath") > 0 Then
+                    Dim idx As Integer = Script.IndexOf(line)
+                    Script = Script.Remove(idx, line.Length)
                 End If
             End If
         Next
