@@ -244,26 +244,26 @@ Public Class CGraphics
     End Function
 
     Public Function ImageWidth(ByVal szFile As String) As Integer
-        Dim g As Bitmap
+        Dim bmp As Bitmap
 
         ' This decodes the whole file just for one dimension and throws if the file is missing.
-        g = Bitmap.FromFile(szFile)
+        bmp = Bitmap.FromFile(szFile)
 
-        ImageWidth = g.Width
+        ImageWidth = bmp.Width
 
-        g.Dispose()
-        g = Nothing
+        bmp.Dispose()
+        bmp = Nothing
     End Function
 
     Public Function ImageHeight(ByVal szFile As String) As Integer
-        Dim g As Bitmap
+        Dim bmp As Bitmap
 
-        g = Bitmap.FromFile(szFile)
+        bmp = Bitmap.FromFile(szFile)
 
-        ImageHeight = g.Height
+        ImageHeight = bmp.Height
 
-        g.Dispose()
-        g = Nothing
+        bmp.Dispose()
+        bmp = Nothing
     End Function
 
     Function ImageAlpha(ByVal oImage As Object, ByVal Alpha As Integer) As Image
