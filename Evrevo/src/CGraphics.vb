@@ -15,7 +15,7 @@ Public Class CGraphics
     Private _Container As System.Drawing.Drawing2D.GraphicsContainer
 #End Region
 
-#Region "String drxawing"
+#Region "String drawing"
     Private _StringFormat As New System.Drawing.StringFormat
     Private _StringAlign As Integer
     Public StringShadow As Boolean
@@ -244,26 +244,26 @@ Public Class CGraphics
     End Function
 
     Public Function ImageWidth(ByVal szFile As String) As Integer
-        Dim g As Bitmap
+        Dim bmp As Bitmap
 
         ' This decodes the whole file just for one dimension and throws if the file is missing.
-        g = Bitmap.FromFile(szFile)
+        bmp = Bitmap.FromFile(szFile)
 
-        ImageWidth = g.Width
+        ImageWidth = bmp.Width
 
-        g.Dispose()
-        g = Nothing
+        bmp.Dispose()
+        bmp = Nothing
     End Function
 
     Public Function ImageHeight(ByVal szFile As String) As Integer
-        Dim g As Bitmap
+        Dim bmp As Bitmap
 
-        g = Bitmap.FromFile(szFile)
+        bmp = Bitmap.FromFile(szFile)
 
-        ImageHeight = g.Height
+        ImageHeight = bmp.Height
 
-        g.Dispose()
-        g = Nothing
+        bmp.Dispose()
+        bmp = Nothing
     End Function
 
     Function ImageAlpha(ByVal oImage As Object, ByVal Alpha As Integer) As Image
@@ -318,9 +318,6 @@ Public Class CGraphics
 
     Public Sub DrawImage(ByVal img As Object, ByVal x As Integer, ByVal y As Integer, Optional ByVal a As Object = Nothing, Optional ByVal b As Object = Nothing, Optional ByVal srcwidth As Object = Nothing, Optional ByVal srcheight As Object = Nothing, Optional ByVal maxwidth As Object = Nothing, Optional ByVal maxheight As Object = Nothing)
         If img Is Nothing Then Exit Sub
-
-        x = x
-        y = y
 
         ' Draw tiled if they want to scale
         If Not maxheight Is Nothing And Not maxwidth Is Nothing And Not srcheight Is Nothing And Not srcwidth Is Nothing And Not a Is Nothing And Not b Is Nothing Then
@@ -379,29 +376,29 @@ Public Class CGraphics
         End If
     End Sub
 
-    Private Sub DrawImageTiled(ByRef image As Object, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal width As Integer, ByVal height As Integer, ByVal maxwidth As Integer, ByVal maxheight As Integer)
+    Private Sub DrawImageTiled(ByRef image As Object, ByVal x As Integer, ByVal y As Integer, ByVal srcX As Integer, ByVal srcY As Integer, ByVal width As Integer, ByVal height As Integer, ByVal tileWidth As Integer, ByVal tileHeight As Integer)
         Dim width2, height2, i, j, a, b As Integer
         ' The column count rounds up. For a 250 wide area with 100 wide tiles that is 3 columns,
         ' and the last is 50 wide. A tile size of zero raises DivideByZeroException.
-        j = width \ maxwidth
-        If width Mod maxwidth > 0 Then j = j + 1
-        i = height \ maxheight
-        If height Mod maxheight > 0 Then i = i + 1
+        j = width \ tileWidth
+        If width Mod tileWidth > 0 Then j = j + 1
+        i = height \ tileHeight
+        If height Mod tileHeight > 0 Then i = i + 1
         For a = 1 To i
             For b = 1 To j
-                If (b - 1) * maxwidth + maxwidth > width Then
-                    width2 = width - (b - 1) * maxwidth
+                If (b - 1) * tileWidth + tileWidth > width Then
+                    width2 = width - (b - 1) * tileWidth
                 Else
-                    width2 = maxwidth
+                    width2 = tileWidth
                 End If
-                If (a - 1) * maxheight + maxheight > height Then
-                    height2 = height - (a - 1) * maxheight
+                If (a - 1) * tileHeight + tileHeight > height Then
+                    height2 = height - (a - 1) * tileHeight
                 Else
-                    height2 = maxheight
+                    height2 = tileHeight
                 End If
-                ' Each tile crops the source at (cx, cy) to width2 × height2, so edge tiles are
+                ' Each tile crops the source at (srcX, srcY) to width2 × height2, so edge tiles are
                 ' cut off rather than squeezed.
-                DrawImage(image, x + (b - 1) * maxwidth, y + (a - 1) * maxheight, CInt(cx), CInt(cy), CInt(width2), CInt(height2))
+                DrawImage(image, x + (b - 1) * tileWidth, y + (a - 1) * tileHeight, srcX, srcY, width2, height2)
             Next
         Next
     End Sub
@@ -498,9 +495,6 @@ Public Class CGraphics
 
         ' This holds the colour to draw
         Dim sBrush As System.Drawing.SolidBrush
-
-        Dim px As Integer = x
-        Dim py As Integer = y
 
         ' Setup the font and brush
         sBrush = New System.Drawing.SolidBrush(Color.FromArgb(StringHaloOpacity, Brush.Brush.Color.R, Brush.Brush.Color.G, Brush.Brush.Color.B))
@@ -674,8 +668,7 @@ Public Class CGraphics
         Dim sizeF As New SizeF(diameter, diameter)
         Dim arc As New RectangleF(BaseRect.Location, sizeF)
 
-        Dim path As Drawing2D.GraphicsPath = gp
-        With path
+        With gp
             ' The corners are added clockwise, starting top left, and CloseFigure joins them with
             ' straight edges.
             .AddArc(arc, 180, 90)

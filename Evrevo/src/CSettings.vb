@@ -164,24 +164,24 @@ Public Class CSettings
             ' text is not used, so Path itself must name the wanted nodes, e.g. "settings/widget"
             ' rather than "settings" plus "widget".
             Dim sNodeList As New CSettings.NodeList
-            Dim NewNode As XmlNode
+            Dim ListNode As XmlNode
             If ChildNodeName = String.Empty Then
-                NewNode = oXmlDoc.SelectSingleNode(Path)
-                Dim nList As XmlNodeList = NewNode.ChildNodes
-                For Each NewNode In nList
+                ListNode = oXmlDoc.SelectSingleNode(Path)
+                Dim nList As XmlNodeList = ListNode.ChildNodes
+                For Each ListNode In nList
                     ' Comments and whitespace-only nodes are skipped. Text, CDATA and
                     ' significant-whitespace children are still added.
-                    If Not NewNode.NodeType = XmlNodeType.Comment And Not NewNode.NodeType = XmlNodeType.Whitespace Then
+                    If Not ListNode.NodeType = XmlNodeType.Comment And Not ListNode.NodeType = XmlNodeType.Whitespace Then
                         'Whitespace is added for the updating of settings files...
-                        sNodeList.Add(NewNode)
+                        sNodeList.Add(ListNode)
                     End If
                 Next
             Else
                 ' This branch does no filtering; whatever the XPath matches is added, attributes
                 ' included.
                 Dim nList As XmlNodeList = oXmlDoc.SelectNodes(Path)
-                For Each NewNode In nList
-                    sNodeList.Add(NewNode)
+                For Each ListNode In nList
+                    sNodeList.Add(ListNode)
                 Next
             End If
 
@@ -259,11 +259,9 @@ Public Class CSettings
         Try
             If Children = True Then
                 Dim oParentNode As XmlNode = oXmlDoc.SelectSingleNode(Path)
-                Dim oNodeList As XmlNodeList = oParentNode.ChildNodes
-                Return oNodeList
+                Return oParentNode.ChildNodes
             Else
-                Dim oNodeList As XmlNodeList = oXmlDoc.SelectNodes(Path)
-                Return oNodeList
+                Return oXmlDoc.SelectNodes(Path)
             End If
         Catch ex As Exception
             Return Nothing
@@ -519,14 +517,14 @@ Public Class CSettings
     ''' <remarks></remarks>
     Public Function CreateAttributeOnNode(ByVal szName As String, ByRef mNode As XmlNode, Optional ByVal szVal As String = "") As Boolean
         Try
-            Dim oTempAttrib As XmlAttribute = oXmlDoc.CreateAttribute(szName)
-            oTempAttrib.Value = szVal
+            Dim oNewAttrib As XmlAttribute = oXmlDoc.CreateAttribute(szName)
+            oNewAttrib.Value = szVal
             ' mNode must be an element belonging to oXmlDoc. The shared oNode is left pointing at
             ' it.
             oNode = mNode
-            oNode.Attributes.Append(oTempAttrib)
+            oNode.Attributes.Append(oNewAttrib)
             oXmlDoc.Save(szXmlDoc)
-            oTempAttrib = Nothing
+            oNewAttrib = Nothing
             CreateAttributeOnNode = True
             oXmlDoc.Save(szXmlDoc)
             Return True

@@ -53,16 +53,14 @@ Public Class VSAEngine
         _Engine.Close()
         _Engine = Nothing
 
-        Dim str As String
+        Dim szAssembly As String
         Dim info As IO.FileInfo
-        Dim e As Exception
         If Not _Assemblies Is Nothing Then
-            For Each str In _Assemblies
-                info = New IO.FileInfo(_AppPath & "/" & str)
+            For Each szAssembly In _Assemblies
+                info = New IO.FileInfo(_AppPath & "/" & szAssembly)
                 Try
                     If info.Exists Then info.Delete()
                 Catch ex As Exception
-                    e = ex
                 End Try
             Next
         End If
@@ -113,10 +111,8 @@ Public Class VSAEngine
             ' This is the name for the WidgetScript Module. 
             Dim str As New System.Text.StringBuilder
             Dim guid As System.Guid = System.Guid.NewGuid
-            Dim s As Object
-            s = guid.ToString
             str.Append("evrevo://")
-            str.Append(s)
+            str.Append(guid.ToString)
             rootMoniker = str.ToString
             str = Nothing
 
@@ -160,7 +156,6 @@ Public Class VSAEngine
             End If
             itemToAdd = CType(_Engine.Items.CreateItem(RefName, VsaItemType.Reference, VsaItemFlag.None), VsaReferenceItem)
             If bSystemFile Then
-                Dim info As New IO.FileInfo(RefName)
                 Try
                     dll.CopyTo(_AppPath & "\" & dll.Name)
                     _Assemblies.Add(dll.Name)
@@ -226,9 +221,9 @@ Public Class VSAEngine
         Dim pos As Integer
         Dim referenceKey As String
         Dim commentKey As String
-        Dim r As String
-        Dim s As String
-        Dim st As String
+        Dim header As String
+        Dim reference As String
+        Dim line As String
         Select Case _Language.ToLower
             Case "jscript.net"
                 pos = Script.IndexOf("module widgetscript")
@@ -239,27 +234,27 @@ Public Class VSAEngine
                 referenceKey = "Imports"
                 commentKey = "' "
         End Select
-        r = Script.Substring(0, Math.Max(pos, 0))
-        Dim referenceLines() As String = r.Split(CType(vbCr, Char))
+        header = Script.Substring(0, Math.Max(pos, 0))
+        Dim referenceLines() As String = header.Split(CType(vbCr, Char))
         Dim i As Integer
         For i = 0 To referenceLines.Length - 1
-            s = referenceLines(i)
-            s = s.Replace(vbCr, String.Empty)
-            s = s.Replace(vbLf, String.Empty)
-            s = s.Replace(vbCrLf, String.Empty)
-            st = s
-            If s.IndexOf(referenceKey) >= 0 Then
-                s = s.Replace(referenceKey, String.Empty)
-                s = s.Trim()
-                s = s.TrimStart()
-                If s.Length > 0 AndAlso s.Substring(0, 1) = " " Then
-                    s = s.Substring(1, s.Length - 1)
+            reference = referenceLines(i)
+            reference = reference.Replace(vbCr, String.Empty)
+            reference = reference.Replace(vbLf, String.Empty)
+            reference = reference.Replace(vbCrLf, String.Empty)
+            line = reference
+            If reference.IndexOf(referenceKey) >= 0 Then
+                reference = reference.Replace(referenceKey, String.Empty)
+                reference = reference.Trim()
+                reference = reference.TrimStart()
+                If reference.Length > 0 AndAlso reference.Substring(0, 1) = " " Then
+                    reference = reference.Substring(1, reference.Length - 1)
                 End If
-                s = s.Replace("#WidgetPath#", _WidgetPath)
-                AddReference(s)
-                If st.IndexOf("WidgetPath") > 0 Then
-                    Dim idx As Integer = Script.IndexOf(st)
-                    Script = Script.Remove(idx, st.Length)
+                reference = reference.Replace("#WidgetPath#", _WidgetPath)
+                AddReference(reference)
+                If line.IndexOf("WidgetPath") > 0 Then
+                    Dim idx As Integer = Script.IndexOf(line)
+                    Script = Script.Remove(idx, line.Length)
                 End If
             End If
         Next
