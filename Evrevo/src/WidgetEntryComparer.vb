@@ -1,6 +1,5 @@
 Imports System
 Imports System.Collections
-Imports KControls.frameProc
 
 Public Class WidgetEntryComparer : Implements IComparer
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare

@@ -1,5 +1,3 @@
-Imports KControls.frameProc
-
 Partial Public Class frmHelp
     Inherits Carbon.DialogBase
     Public File As String

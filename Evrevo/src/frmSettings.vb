@@ -1,8 +1,5 @@
 Option Explicit On
 
-Imports KLib.CBase
-Imports KLib
-
 
 Partial Public Class frmSettings
     Inherits Carbon.DialogBase
