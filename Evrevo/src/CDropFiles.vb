@@ -11,7 +11,7 @@ Public Class CDropFiles
     '''<summary>Gets the number of files dropped onto the widget</summary>
     Public ReadOnly Property Count() As Integer
         Get
-            Return CInt(szFiles.GetUpperBound(0) + 1)
+            Return szFiles.GetUpperBound(0) + 1
         End Get
     End Property
 

@@ -1029,9 +1029,9 @@ Public Class frmConfigure
         ' working after this dialog closes. The ids are 100001 for widget focus, 100002 for
         ' Foreplay and 100003 for the tray menu, and whatever handles WM_HOTKEY must use the same
         ' ids.
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100001, Settings.WidgetFocusMod, CInt(GetKeyValue(Settings.WidgetFocusKey)))
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100002, Settings.ForeplayMod, CInt(GetKeyValue(Settings.ForeplayKey)))
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100003, Settings.TrayMenuMod, CInt(GetKeyValue(Settings.TrayMenuKey)))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100001, Settings.WidgetFocusMod, GetKeyValue(Settings.WidgetFocusKey))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100002, Settings.ForeplayMod, GetKeyValue(Settings.ForeplayKey))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100003, Settings.TrayMenuMod, GetKeyValue(Settings.TrayMenuKey))
 
         ' These writes go through _Settings, which must have been assigned by the caller. Closing
         ' sets it back to Nothing.

@@ -653,7 +653,7 @@ Partial Public Class frmSettings
         End If
 
         Dim fnt As Font = New Font(_Settings.GetSettingAttribute(sb.ToString, "name"), CInt(lSize))
-        Dim DialogFnt As Font = New Font(fnt, CType(fntStyle, FontStyle))
+        Dim DialogFnt As Font = New Font(fnt, fntStyle)
 
         ' Snapshot for RestoreSetting. Control is a copy passed ByVal, so it is stored back into
         ' _Controls.
