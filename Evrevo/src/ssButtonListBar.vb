@@ -188,8 +188,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the text for this item")> _
     Public Property Text() As String
         Get
-            Dim s As String = m_caption
-            Return s
+            Return m_caption
         End Get
         Set(ByVal Value As String)
             m_caption = Value
@@ -205,8 +204,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the tooltip for this item")> _
     Public Property ToolTip() As String
         Get
-            Dim s As String = m_toolTip
-            Return s
+            Return m_toolTip
         End Get
         Set(ByVal Value As String)
             m_toolTip = Value
@@ -216,8 +214,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets an object associated with this item")> _
     Public Property Tag() As Object
         Get
-            Dim obj As Object = m_tag
-            Return obj
+            Return m_tag
         End Get
         Set(ByVal Value As Object)
             m_tag = Value
@@ -227,8 +224,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the icon index for this item")> _
     Public Property IconIndex() As Integer
         Get
-            Dim i As Integer = m_iconIndex
-            Return i
+            Return m_iconIndex
         End Get
         Set(ByVal Value As Integer)
             m_iconIndex = Value
@@ -241,8 +237,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets whether this item is enabled")> _
     Public Property Enabled() As Boolean
         Get
-            Dim b As Boolean = m_enabled
-            Return b
+            Return m_enabled
         End Get
         Set(ByVal Value As Boolean)
             m_enabled = Value
@@ -255,8 +250,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the owning ButtonListBar for this item")> _
     Friend Property Owner() As ButtonListBar
         Get
-            Dim bar As ButtonListBar = m_owner
-            Return bar
+            Return m_owner
         End Get
         Set(ByVal Value As ButtonListBar)
             m_owner = Value
@@ -270,8 +264,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the start position of the item in the bar.  For internal use only")> _
     Friend Property Start() As Integer
         Get
-            Dim i As Integer = m_start
-            Return i
+            Return m_start
         End Get
         Set(ByVal Value As Integer)
             m_start = Value
@@ -281,8 +274,7 @@ Public Class ButtonListBarItem
     <Description("Gets/sets the extent of the item in the bar.  For internal use only")> _
     Friend Property Extent() As Integer
         Get
-            Dim i As Integer = m_extent
-            Return i
+            Return m_extent
         End Get
         Set(ByVal Value As Integer)
             m_extent = Value
@@ -291,8 +283,7 @@ Public Class ButtonListBarItem
 
     Public Property Selected() As Boolean
         Get
-            Dim f As Boolean = m_selected
-            Return f
+            Return m_selected
         End Get
         Set(ByVal Value As Boolean)
             ' A change is applied only when the value differs and the item has an owner, so an
@@ -307,8 +298,7 @@ Public Class ButtonListBarItem
 
     Friend Property MouseDown() As Boolean
         Get
-            Dim f As Boolean = m_mouseDown
-            Return f
+            Return m_mouseDown
         End Get
         Set(ByVal Value As Boolean)
             m_mouseDown = Value
@@ -317,8 +307,7 @@ Public Class ButtonListBarItem
 
     Friend Property MouseOver() As Boolean
         Get
-            Dim f As Boolean = m_mouseOver
-            Return f
+            Return m_mouseOver
         End Get
         Set(ByVal Value As Boolean)
             m_mouseOver = Value
@@ -352,8 +341,7 @@ Public Class SelectionChangedEventArgs
     <Description("Gets the item that selection has changed to")> _
     Public ReadOnly Property Item() As ButtonListBarItem
         Get
-            Dim selItem As ButtonListBarItem = m_item
-            Return selItem
+            Return m_item
         End Get
     End Property
 
@@ -388,8 +376,7 @@ Public Class ItemClickEventArgs
     <Description("Gets the item that selection has changed to")> _
     Public ReadOnly Property Item() As ButtonListBarItem
         Get
-            Dim clickedItem As ButtonListBarItem = m_item
-            Return clickedItem
+            Return m_item
         End Get
     End Property
 
@@ -400,24 +387,21 @@ Public Class ItemClickEventArgs
     <Description("Gets the X position of the mouse if the item click was done using the Mouse.  If the click was done using keys, this property is 0.  Check MouseButton parameter to see if it was a mouse event.")> _
     Public ReadOnly Property X() As Integer
         Get
-            Dim i As Integer = m_ptClick.X
-            Return i
+            Return m_ptClick.X
         End Get
     End Property
 
     <Description("Gets the Y position of the mouse if the item click was done using the Mouse.  If the click was done using keys, this property is 0.  Check MouseButton parameter to see if it was a mouse event.")> _
     Public ReadOnly Property Y() As Integer
         Get
-            Dim i As Integer = m_ptClick.Y
-            Return i
+            Return m_ptClick.Y
         End Get
     End Property
 
     <Description("Gets the mouse button used to perform the item click if it was done using the Mouse.  If the click was done using keys, the button will be set to None.")> _
     Public ReadOnly Property Button() As MouseButtons
         Get
-            Dim btn As MouseButtons = m_button
-            Return btn
+            Return m_button
         End Get
     End Property
 
