@@ -138,7 +138,7 @@ Partial Public Class frmSettings
     ''' Builds one row per dialog entry. The panel and form then shrink when the rows fit inside the
     ''' panel's designed height.
     ''' </summary>
-    Public Sub New(ByRef s As CSettings, ByRef owner As frmWidget)
+    Public Sub New(ByRef Config As CSettings, ByRef owner As frmWidget)
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
@@ -147,7 +147,7 @@ Partial Public Class frmSettings
         End If
 
         'Add any initialization after the InitializeComponent() call
-        _Settings = s
+        _Settings = Config
         _Owner = owner
 
         HeaderStartColor = "#4897CF"
@@ -195,7 +195,7 @@ Partial Public Class frmSettings
 
         ' Rows are built in document order. Whitespace, comment and duplicate children are dropped
         ' by ValidateEntry.
-        For Each XmlNode As Xml.XmlNode In _SettingS.GetNodeList("widgetroot/widgetdialog", True)
+        For Each XmlNode As Xml.XmlNode In _Settings.GetNodeList("widgetroot/widgetdialog", True)
             If ValidateEntry(XmlNode) Then
                 control = New SettingsControl()
                 control.Setting = New WidgetSetting()
@@ -1348,7 +1348,7 @@ Partial Public Class frmSettings
         pnlMain.Focus()
     End Sub
 
-    Private Sub frmPref_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
+    Private Sub frmSettings_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         pnlMain.Focus()
     End Sub
 
