@@ -59,33 +59,33 @@ Public Class CEvrevo
         If fileName.Length Then
 
             '-- Widget Information
-            Dim makeWidget As New IO.FileInfo(fileName)
+            Dim KapFile As New IO.FileInfo(fileName)
 
             '-- Widget File Entry Name
-            Dim szWidgetFile As String = makeWidget.Name
+            Dim szWidgetFile As String = KapFile.Name
 
             ''-- Widget Options Name
-            Dim szWidgetOptions = makeWidget.DirectoryName & "/widget.options"
+            Dim szWidgetOptions = KapFile.DirectoryName & "/widget.options"
 
             '-- Widget Directory Name
-            Dim szWidgetDir = makeWidget.Directory.Name.Replace(".widget", "")
+            Dim szWidgetDir = KapFile.Directory.Name.Replace(".widget", "")
 
             '-- Check to see if this widget file resides in a widget directory
-            If makeWidget.Directory.Parent.Name = "widgets" Then
+            If KapFile.Directory.Parent.Name = "widgets" Then
 
                 '-- Make sure the user is not doing anything Stupid
-                If makeWidget.Directory.Extension = ".widget" Then
+                If KapFile.Directory.Extension = ".widget" Then
 
                     ' From KapWeather.widget\KapWeather.kap this gives szKapName "KapWeather",
                     ' szWidgetDir "KapWeather" and the config file
                     ' KapWeather.widget/KapWeather.config.
-                    Dim wIdget As frmMain.SWidgetEntry
-                    wIdget.szKapName = szWidgetFile.Replace(".kap", "") '-- No extension --
-                    wIdget.szWidgetDir = szWidgetDir
+                    Dim Entry As frmMain.SWidgetEntry
+                    Entry.szKapName = szWidgetFile.Replace(".kap", "") '-- No extension --
+                    Entry.szWidgetDir = szWidgetDir
 
                     '-- Config File --
-                    Dim Config As New CSettings(makeWidget.Directory.FullName & "/" & wIdget.szKapName & ".config")
-                    wIdget.szWidgetName = Config.GetSettingNode("widgetroot/kapinfo/name")
+                    Dim Config As New CSettings(KapFile.Directory.FullName & "/" & Entry.szKapName & ".config")
+                    Entry.szWidgetName = Config.GetSettingNode("widgetroot/kapinfo/name")
                     Config = Nothing
 
                     ' Load the widget
@@ -93,12 +93,12 @@ Public Class CEvrevo
                     ' Every field of the load object is set before Start, so the thread never
                     ' reads a half-filled entry.
                     NewWidgetThread.NewNode = True
-                    NewWidgetThread.WidgetEntry = wIdget
+                    NewWidgetThread.WidgetEntry = Entry
                     ' Loading runs on its own thread so the caller returns without waiting for the
                     ' widget.
                     Dim tNewWidget As New Threading.Thread(AddressOf NewWidgetThread.Load)
                     tNewWidget.Start()
-                    wIdget = Nothing
+                    Entry = Nothing
                     OpenWidget = True
 
                 Else
