@@ -53,14 +53,14 @@ Public Class frmConfigure
             g.Dispose()
             Dim b As New SolidBrush(System.Drawing.SystemColors.ControlDark)
             e.Graphics.DrawString(item.Description, Me.Font, b, 200, 20)
-            Dim grip As Font
-            grip = New Font(Me.Font.FontFamily, Me.Font.Size + 3, Me.Font.Style, Me.Font.Unit)
+            Dim titleFont As Font
+            titleFont = New Font(Me.Font.FontFamily, Me.Font.Size + 3, Me.Font.Style, Me.Font.Unit)
             b = New SolidBrush(System.Drawing.SystemColors.ControlText)
             e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
             ' The title is drawn 3 points larger at y = 3, with the description below it at y =
             ' 20.
-            e.Graphics.DrawString(item.Text, grip, b, 200, 3)
-            grip.Dispose()
+            e.Graphics.DrawString(item.Text, titleFont, b, 200, 3)
+            titleFont.Dispose()
             b.Dispose()
 
             e.Graphics.DrawImage(bm, 149, 0, 48, 39)
