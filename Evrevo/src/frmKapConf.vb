@@ -122,7 +122,7 @@ Public Class frmKapConf
 
         lblEvrevoVersion.Text = "Evrevo Version " & Application.ProductVersion
 
-        Dim tmpNode As String
+        Dim NodeValue As String
 
         txtAboutFontColor.Text = _
             oSettings.GetSettingNode("evrevo/global/aboutboxen/fontcolor")
@@ -131,10 +131,10 @@ Public Class frmKapConf
         txtAboutTitleSize.Text = _
             oSettings.GetSettingNode("evrevo/global/aboutboxen/titlesize")
 
-        tmpNode = oSettings.GetSettingNode("evrevo/global/widgets/snaptoscreen")
+        NodeValue = oSettings.GetSettingNode("evrevo/global/widgets/snaptoscreen")
 
         ' Anything other than "0", including an empty value, counts as on.
-        Select Case tmpNode
+        Select Case NodeValue
             Case "0"
                 chkSnap.Checked = False
             Case Else
@@ -143,18 +143,18 @@ Public Class frmKapConf
 
         txtSnap.Text = oSettings.GetSettingNode("evrevo/global/widgets/snapdistance")
 
-        tmpNode = oSettings.GetSettingNode("evrevo/global/winstartup")
+        NodeValue = oSettings.GetSettingNode("evrevo/global/winstartup")
 
-        Select Case tmpNode
+        Select Case NodeValue
             Case "0"
                 chkWinStartup.Checked = False
             Case Else
                 chkWinStartup.Checked = True
         End Select
 
-        tmpNode = oSettings.GetSettingNode("evrevo/global/onalldesks")
+        NodeValue = oSettings.GetSettingNode("evrevo/global/onalldesks")
 
-        Select Case tmpNode
+        Select Case NodeValue
             Case "0"
                 chkVirtualDesks.Checked = False
             Case Else
