@@ -20,7 +20,7 @@ Partial Class frmConfigure
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ListBox1 = New System.Windows.Forms.ListBox
+        Me.lstPanels = New System.Windows.Forms.ListBox
         Me.cmdCancel = New System.Windows.Forms.Button
         Me.cmdOk = New System.Windows.Forms.Button
         Me.pnlGeneral = New System.Windows.Forms.Panel
@@ -93,13 +93,13 @@ Partial Class frmConfigure
         Me.pnlAdvanced.SuspendLayout()
         Me.SuspendLayout()
         '
-        'ListBox1
+        'lstPanels
         '
-        Me.ListBox1.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawVariable
-        Me.ListBox1.Location = New System.Drawing.Point(8, 10)
-        Me.ListBox1.Name = "ListBox1"
-        Me.ListBox1.Size = New System.Drawing.Size(120, 316)
-        Me.ListBox1.TabIndex = 0
+        Me.lstPanels.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawVariable
+        Me.lstPanels.Location = New System.Drawing.Point(8, 10)
+        Me.lstPanels.Name = "lstPanels"
+        Me.lstPanels.Size = New System.Drawing.Size(120, 316)
+        Me.lstPanels.TabIndex = 0
         '
         'cmdCancel
         '
@@ -759,7 +759,7 @@ Partial Class frmConfigure
         Me.Controls.Add(Me.pnlGeneral)
         Me.Controls.Add(Me.cmdCancel)
         Me.Controls.Add(Me.cmdOk)
-        Me.Controls.Add(Me.ListBox1)
+        Me.Controls.Add(Me.lstPanels)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MaximumSize = New System.Drawing.Size(528, 376)
@@ -780,7 +780,7 @@ Partial Class frmConfigure
 
     End Sub
 
-    Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
+    Friend WithEvents lstPanels As System.Windows.Forms.ListBox
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
     Friend WithEvents cmdOk As System.Windows.Forms.Button
     Friend WithEvents pnlGeneral As System.Windows.Forms.Panel

@@ -35,9 +35,9 @@ Public Class frmConfigure
         Me.PaintPanel(e.Graphics, 144, 50, Me.ClientSize.Width - 144 - 8, Me.ClientSize.Height - 50 - 42)
         Me.PaintPanel(e.Graphics, 144, -10, Me.ClientSize.Width - 144 + 10, 50)
 
-        If ListBox1.SelectedItem IsNot Nothing Then
+        If lstPanels.SelectedItem IsNot Nothing Then
             Dim item As KListItem
-            item = DirectCast(ListBox1.SelectedItem, KListItem)
+            item = DirectCast(lstPanels.SelectedItem, KListItem)
 
             Dim bm As System.Drawing.Bitmap
             ' The icon is scaled to 48x48 but drawn into a 48x39 bitmap, so its bottom 9 rows are
@@ -121,36 +121,36 @@ Public Class frmConfigure
         fs.Close()
         fs = Nothing
 
-        ListBox1.Items.Add(New KListItem(Language.listGeneral, objImage, Language.tagGeneral))
+        lstPanels.Items.Add(New KListItem(Language.listGeneral, objImage, Language.tagGeneral))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\widgets.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listWidgets, objImage, Language.tagWidgets))
+        lstPanels.Items.Add(New KListItem(Language.listWidgets, objImage, Language.tagWidgets))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\hotkeys.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listHotkeys, objImage, Language.tagHotkeys))
+        lstPanels.Items.Add(New KListItem(Language.listHotkeys, objImage, Language.tagHotkeys))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\foreplay.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
-        ListBox1.Items.Add(New KListItem(Language.listForeplay, objImage, Language.tagForeplay))
+        lstPanels.Items.Add(New KListItem(Language.listForeplay, objImage, Language.tagForeplay))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\updates.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listUpdates, objImage, Language.tagUpdates))
+        lstPanels.Items.Add(New KListItem(Language.listUpdates, objImage, Language.tagUpdates))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\advanced.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listAdvanced, objImage, Language.tagAdvanced))
+        lstPanels.Items.Add(New KListItem(Language.listAdvanced, objImage, Language.tagAdvanced))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\debug.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
@@ -158,13 +158,13 @@ Public Class frmConfigure
 
         ' The debug entry has an empty tag. It is matched by text in ListBox1_SelectedIndexChanged
         ' like the others.
-        ListBox1.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
+        lstPanels.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
 
         _Pen = New Pen(System.Drawing.SystemColors.ControlLight)
         ' Every panel is shown where the General panel is laid out.
         _PanelLocation = pnlGeneral.Location
         ' Selecting the first item raises SelectedIndexChanged, which shows the General panel.
-        ListBox1.SelectedIndex = 0
+        lstPanels.SelectedIndex = 0
 
         'Set form settings
         LoadInitialSettings()
@@ -339,13 +339,13 @@ Public Class frmConfigure
     End Sub
 #End Region
 
-#Region "CB ListBox1 Events"
+#Region "CB lstPanels Events"
     Private _Pen As Pen
     ''' <summary>
     ''' With an empty list e.Index is -1, so Items(e.Index) throws. The Catch then draws the form's
     ''' caption instead.
     ''' </summary>
-    Private Sub DrawItemHandler(ByVal sender As Object, ByVal e As DrawItemEventArgs) Handles ListBox1.DrawItem
+    Private Sub DrawItemHandler(ByVal sender As Object, ByVal e As DrawItemEventArgs) Handles lstPanels.DrawItem
         ' Draw the background of the ListBox control for each item. 
         Dim r As Rectangle = e.Bounds
         e.DrawBackground()
@@ -355,7 +355,7 @@ Public Class frmConfigure
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
         Try
 
-            Dim li As KListItem = DirectCast(ListBox1.Items(e.Index), KListItem)
+            Dim li As KListItem = DirectCast(lstPanels.Items(e.Index), KListItem)
 
             If li.ItemImage IsNot Nothing Then
                 e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -369,7 +369,7 @@ Public Class frmConfigure
 
         Catch
             If e.Index <> -1 Then
-                e.Graphics.DrawString(ListBox1.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
+                e.Graphics.DrawString(lstPanels.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
             Else
                 e.Graphics.DrawString(Me.Text, e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
             End If
@@ -383,7 +383,7 @@ Public Class frmConfigure
     ''' DrawMode OwnerDrawVariable in the designer makes this run once per item. 20 px fits the 18
     ''' px icon plus 1 px above and below.
     ''' </summary>
-    Private Sub MeasureItemHandler(ByVal sender As Object, ByVal e As MeasureItemEventArgs) Handles ListBox1.MeasureItem
+    Private Sub MeasureItemHandler(ByVal sender As Object, ByVal e As MeasureItemEventArgs) Handles lstPanels.MeasureItem
         'Increase size of list box text..
         e.ItemHeight = 20
     End Sub
@@ -392,9 +392,9 @@ Public Class frmConfigure
     ''' The panel is chosen by the item's text, so each KListItem's Text must equal the matching
     ''' Language.list* string exactly. Each case hides the other five panels before showing its own.
     ''' </summary>
-    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
+    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPanels.SelectedIndexChanged
         Dim txtSelection As String
-        txtSelection = DirectCast(ListBox1.SelectedItem, KListItem).Text
+        txtSelection = DirectCast(lstPanels.SelectedItem, KListItem).Text
         'Invalidate panel button region
         'select appropriate panel
         Select Case txtSelection
