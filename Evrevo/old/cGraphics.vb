@@ -113,8 +113,8 @@ Public Class CGraphics
     End Function
     Public Function LoadWebImage(ByVal szAddress As String) As Image
         Dim _WebReq As WebRequest = WebRequest.Create(szAddress)
-        Using resPross As WebResponse = _WebReq.GetResponse
-            Dim imgStream As Stream = resPross.GetResponseStream
+        Using response As WebResponse = _WebReq.GetResponse
+            Dim imgStream As Stream = response.GetResponseStream
             ' Image.FromStream needs its stream for the image's whole lifetime, so a copy that
             ' needs none is returned, and the response is closed to free its connection for the
             ' next request. GetResponse throws on a failed request.
@@ -143,10 +143,10 @@ Public Class CGraphics
         ' the origin. To spin a 32x32 image drawn at (10, 10) around its own centre, pass a pivot
         ' of (26, 26).
         Dim box As GraphicsContainer = oGraphics.BeginContainer
-        Dim matrix1 As Drawing2D.Matrix = oGraphics.Transform
+        Dim matrix As Drawing2D.Matrix = oGraphics.Transform
         If iAngle <> 0 Then
-            matrix1.RotateAt(iAngle, New PointF(pX, pY), MatrixOrder.Append)
-            oGraphics.Transform = matrix1
+            matrix.RotateAt(iAngle, New PointF(pX, pY), MatrixOrder.Append)
+            oGraphics.Transform = matrix
         End If
         oGraphics.DrawImage(oImg, theX, theY, oImg.Width, oImg.Height)
         oGraphics.EndContainer(box)
@@ -155,10 +155,10 @@ Public Class CGraphics
     End Function
     Public Function DrawRotateCacheImage(ByRef oImg As Image, ByVal iAngle As Integer, ByVal theX As Integer, ByVal theY As Integer, Optional ByVal pX As Integer = 0, Optional ByVal pY As Integer = 0)
         Dim box As GraphicsContainer = oGraphics.BeginContainer
-        Dim matrix1 As Drawing2D.Matrix = oGraphics.Transform
+        Dim matrix As Drawing2D.Matrix = oGraphics.Transform
         If iAngle <> 0 Then
-            matrix1.RotateAt(iAngle, New PointF(pX, pY), MatrixOrder.Append)
-            oGraphics.Transform = matrix1
+            matrix.RotateAt(iAngle, New PointF(pX, pY), MatrixOrder.Append)
+            oGraphics.Transform = matrix
         End If
         oGraphics.DrawImage(oImg, theX, theY, oImg.Width, oImg.Height)
         oGraphics.EndContainer(box)
