@@ -108,8 +108,7 @@ Public Class CGraphics
     Public Function LoadImage(ByVal szPath As String) As Image
         ' Image.FromFile keeps the file open until the image is disposed. The caller owns the
         ' returned image and disposes it after the cached draws.
-        Dim oImg As Image = Image.FromFile(szPath)
-        Return oImg
+        Return Image.FromFile(szPath)
     End Function
     Public Function LoadWebImage(ByVal szAddress As String) As Image
         Dim _WebReq As WebRequest = WebRequest.Create(szAddress)
