@@ -916,42 +916,42 @@ Public Class frmConfigure
         txtForeplayKey.Text = Settings.ForeplayKey
         txtFocusKey.Text = Settings.WidgetFocusKey
         txtTrayMenuKey.Text = Settings.TrayMenuKey
-        If (Settings.ForeplayMod And 1) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_ALT) Then
             chkForeplayALT.Checked = True
         End If
-        If (Settings.ForeplayMod And 2) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_CONTROL) Then
             chkForeplayCTL.Checked = True
         End If
-        If (Settings.ForeplayMod And 4) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_SHIFT) Then
             chkForeplaySHIFT.Checked = True
         End If
-        If (Settings.ForeplayMod And 8) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_WIN) Then
             chkForeplayWIN.Checked = True
         End If
 
-        If (Settings.WidgetFocusMod And 1) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_ALT) Then
             chkFocusALT.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 2) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_CONTROL) Then
             chkFocusCTL.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 4) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_SHIFT) Then
             chkFocusSHIFT.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 8) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_WIN) Then
             chkFocusWIN.Checked = True
         End If
 
-        If (Settings.TrayMenuMod And 1) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_ALT) Then
             chkTrayALT.Checked = True
         End If
-        If (Settings.TrayMenuMod And 2) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_CONTROL) Then
             chkTrayCTL.Checked = True
         End If
-        If (Settings.TrayMenuMod And 4) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_SHIFT) Then
             chkTraySHIFT.Checked = True
         End If
-        If (Settings.TrayMenuMod And 8) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_WIN) Then
             chkTrayWIN.Checked = True
         End If
     End Sub
