@@ -1273,16 +1273,16 @@ Public Class frmConfigure
     ''' access, shows the same alert whatever key was passed.
     ''' </summary>
     Sub ReplaceConfigSettings(ByVal key As String, ByVal val As String)
-        Dim x As XmlDocument
+        Dim xmlDoc As XmlDocument
         Try
             'Initialize node object
             Dim node As XmlNode
-            x = New XmlDocument
+            xmlDoc = New XmlDocument
             ' With the resolver set to Nothing, no external DTD or entity is fetched while
             ' loading.
-            x.XmlResolver = Nothing
-            x.Load(Application.ExecutablePath & ".config")
-            For Each node In x("configuration")("appSettings")
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.Load(Application.ExecutablePath & ".config")
+            For Each node In xmlDoc("configuration")("appSettings")
                 'loop through all child nodes of appsettings
                 If node.Name = "add" Then
                     'if single key node...
@@ -1292,8 +1292,8 @@ Public Class frmConfigure
                     End If
                 End If
             Next
-            x.Save(Application.ExecutablePath & ".config")
-            x = Nothing
+            xmlDoc.Save(Application.ExecutablePath & ".config")
+            xmlDoc = Nothing
         Catch ex As Exception
             StartupForm.Alert("Error Changing Settings", "Sorry, but your account does not have the proper permissions to turn off" & vbCrLf & "Multiple User Support within Evrevo", "", CAppSettings.NotifyType.Evrevo, "")
         End Try
