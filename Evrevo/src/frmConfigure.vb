@@ -35,9 +35,9 @@ Public Class frmConfigure
         Me.PaintPanel(e.Graphics, 144, 50, Me.ClientSize.Width - 144 - 8, Me.ClientSize.Height - 50 - 42)
         Me.PaintPanel(e.Graphics, 144, -10, Me.ClientSize.Width - 144 + 10, 50)
 
-        If ListBox1.SelectedItem IsNot Nothing Then
+        If lstPanels.SelectedItem IsNot Nothing Then
             Dim item As KListItem
-            item = DirectCast(ListBox1.SelectedItem, KListItem)
+            item = DirectCast(lstPanels.SelectedItem, KListItem)
 
             Dim bm As System.Drawing.Bitmap
             ' The icon is scaled to 48x48 but drawn into a 48x39 bitmap, so its bottom 9 rows are
@@ -53,14 +53,14 @@ Public Class frmConfigure
             g.Dispose()
             Dim b As New SolidBrush(System.Drawing.SystemColors.ControlDark)
             e.Graphics.DrawString(item.Description, Me.Font, b, 200, 20)
-            Dim grip As Font
-            grip = New Font(Me.Font.FontFamily, Me.Font.Size + 3, Me.Font.Style, Me.Font.Unit)
+            Dim titleFont As Font
+            titleFont = New Font(Me.Font.FontFamily, Me.Font.Size + 3, Me.Font.Style, Me.Font.Unit)
             b = New SolidBrush(System.Drawing.SystemColors.ControlText)
             e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
             ' The title is drawn 3 points larger at y = 3, with the description below it at y =
             ' 20.
-            e.Graphics.DrawString(item.Text, grip, b, 200, 3)
-            grip.Dispose()
+            e.Graphics.DrawString(item.Text, titleFont, b, 200, 3)
+            titleFont.Dispose()
             b.Dispose()
 
             e.Graphics.DrawImage(bm, 149, 0, 48, 39)
@@ -121,36 +121,36 @@ Public Class frmConfigure
         fs.Close()
         fs = Nothing
 
-        ListBox1.Items.Add(New KListItem(Language.listGeneral, objImage, Language.tagGeneral))
+        lstPanels.Items.Add(New KListItem(Language.listGeneral, objImage, Language.tagGeneral))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\widgets.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listWidgets, objImage, Language.tagWidgets))
+        lstPanels.Items.Add(New KListItem(Language.listWidgets, objImage, Language.tagWidgets))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\hotkeys.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listHotkeys, objImage, Language.tagHotkeys))
+        lstPanels.Items.Add(New KListItem(Language.listHotkeys, objImage, Language.tagHotkeys))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\foreplay.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
-        ListBox1.Items.Add(New KListItem(Language.listForeplay, objImage, Language.tagForeplay))
+        lstPanels.Items.Add(New KListItem(Language.listForeplay, objImage, Language.tagForeplay))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\updates.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listUpdates, objImage, Language.tagUpdates))
+        lstPanels.Items.Add(New KListItem(Language.listUpdates, objImage, Language.tagUpdates))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\advanced.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ListBox1.Items.Add(New KListItem(Language.listAdvanced, objImage, Language.tagAdvanced))
+        lstPanels.Items.Add(New KListItem(Language.listAdvanced, objImage, Language.tagAdvanced))
 
         fs = New System.IO.FileStream(String.Format("{0}\resources\config\debug.png", AppDataPath), IO.FileMode.Open)
         objImage = New Bitmap(Image.FromStream(fs))
@@ -158,13 +158,13 @@ Public Class frmConfigure
 
         ' The debug entry has an empty tag. It is matched by text in ListBox1_SelectedIndexChanged
         ' like the others.
-        ListBox1.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
+        lstPanels.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
 
         _Pen = New Pen(System.Drawing.SystemColors.ControlLight)
         ' Every panel is shown where the General panel is laid out.
         _PanelLocation = pnlGeneral.Location
         ' Selecting the first item raises SelectedIndexChanged, which shows the General panel.
-        ListBox1.SelectedIndex = 0
+        lstPanels.SelectedIndex = 0
 
         'Set form settings
         LoadInitialSettings()
@@ -339,13 +339,13 @@ Public Class frmConfigure
     End Sub
 #End Region
 
-#Region "CB ListBox1 Events"
+#Region "CB lstPanels Events"
     Private _Pen As Pen
     ''' <summary>
     ''' With an empty list e.Index is -1, so Items(e.Index) throws. The Catch then draws the form's
     ''' caption instead.
     ''' </summary>
-    Private Sub DrawItemHandler(ByVal sender As Object, ByVal e As DrawItemEventArgs) Handles ListBox1.DrawItem
+    Private Sub DrawItemHandler(ByVal sender As Object, ByVal e As DrawItemEventArgs) Handles lstPanels.DrawItem
         ' Draw the background of the ListBox control for each item. 
         Dim r As Rectangle = e.Bounds
         e.DrawBackground()
@@ -355,7 +355,7 @@ Public Class frmConfigure
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.ClearTypeGridFit
         Try
 
-            Dim li As KListItem = DirectCast(ListBox1.Items(e.Index), KListItem)
+            Dim li As KListItem = DirectCast(lstPanels.Items(e.Index), KListItem)
 
             If li.ItemImage IsNot Nothing Then
                 e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
@@ -369,7 +369,7 @@ Public Class frmConfigure
 
         Catch
             If e.Index <> -1 Then
-                e.Graphics.DrawString(ListBox1.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
+                e.Graphics.DrawString(lstPanels.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
             Else
                 e.Graphics.DrawString(Me.Text, e.Font, New SolidBrush(e.ForeColor), r.Left, r.Top)
             End If
@@ -383,7 +383,7 @@ Public Class frmConfigure
     ''' DrawMode OwnerDrawVariable in the designer makes this run once per item. 20 px fits the 18
     ''' px icon plus 1 px above and below.
     ''' </summary>
-    Private Sub MeasureItemHandler(ByVal sender As Object, ByVal e As MeasureItemEventArgs) Handles ListBox1.MeasureItem
+    Private Sub MeasureItemHandler(ByVal sender As Object, ByVal e As MeasureItemEventArgs) Handles lstPanels.MeasureItem
         'Increase size of list box text..
         e.ItemHeight = 20
     End Sub
@@ -392,9 +392,9 @@ Public Class frmConfigure
     ''' The panel is chosen by the item's text, so each KListItem's Text must equal the matching
     ''' Language.list* string exactly. Each case hides the other five panels before showing its own.
     ''' </summary>
-    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
+    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPanels.SelectedIndexChanged
         Dim txtSelection As String
-        txtSelection = DirectCast(ListBox1.SelectedItem, KListItem).Text
+        txtSelection = DirectCast(lstPanels.SelectedItem, KListItem).Text
         'Invalidate panel button region
         'select appropriate panel
         Select Case txtSelection
@@ -916,42 +916,42 @@ Public Class frmConfigure
         txtForeplayKey.Text = Settings.ForeplayKey
         txtFocusKey.Text = Settings.WidgetFocusKey
         txtTrayMenuKey.Text = Settings.TrayMenuKey
-        If (Settings.ForeplayMod And 1) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_ALT) Then
             chkForeplayALT.Checked = True
         End If
-        If (Settings.ForeplayMod And 2) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_CONTROL) Then
             chkForeplayCTL.Checked = True
         End If
-        If (Settings.ForeplayMod And 4) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_SHIFT) Then
             chkForeplaySHIFT.Checked = True
         End If
-        If (Settings.ForeplayMod And 8) Then
+        If (Settings.ForeplayMod And HotkeyModifiers.MOD_WIN) Then
             chkForeplayWIN.Checked = True
         End If
 
-        If (Settings.WidgetFocusMod And 1) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_ALT) Then
             chkFocusALT.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 2) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_CONTROL) Then
             chkFocusCTL.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 4) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_SHIFT) Then
             chkFocusSHIFT.Checked = True
         End If
-        If (Settings.WidgetFocusMod And 8) Then
+        If (Settings.WidgetFocusMod And HotkeyModifiers.MOD_WIN) Then
             chkFocusWIN.Checked = True
         End If
 
-        If (Settings.TrayMenuMod And 1) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_ALT) Then
             chkTrayALT.Checked = True
         End If
-        If (Settings.TrayMenuMod And 2) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_CONTROL) Then
             chkTrayCTL.Checked = True
         End If
-        If (Settings.TrayMenuMod And 4) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_SHIFT) Then
             chkTraySHIFT.Checked = True
         End If
-        If (Settings.TrayMenuMod And 8) Then
+        If (Settings.TrayMenuMod And HotkeyModifiers.MOD_WIN) Then
             chkTrayWIN.Checked = True
         End If
     End Sub
@@ -1029,9 +1029,9 @@ Public Class frmConfigure
         ' working after this dialog closes. The ids are 100001 for widget focus, 100002 for
         ' Foreplay and 100003 for the tray menu, and whatever handles WM_HOTKEY must use the same
         ' ids.
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100001, Settings.WidgetFocusMod, CInt(GetKeyValue(Settings.WidgetFocusKey)))
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100002, Settings.ForeplayMod, CInt(GetKeyValue(Settings.ForeplayKey)))
-        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100003, Settings.TrayMenuMod, CInt(GetKeyValue(Settings.TrayMenuKey)))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100001, Settings.WidgetFocusMod, GetKeyValue(Settings.WidgetFocusKey))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100002, Settings.ForeplayMod, GetKeyValue(Settings.ForeplayKey))
+        iRet = RegisterHotKey(StartupForm.Handle.ToInt32, 100003, Settings.TrayMenuMod, GetKeyValue(Settings.TrayMenuKey))
 
         ' These writes go through _Settings, which must have been assigned by the caller. Closing
         ' sets it back to Nothing.
@@ -1273,16 +1273,16 @@ Public Class frmConfigure
     ''' access, shows the same alert whatever key was passed.
     ''' </summary>
     Sub ReplaceConfigSettings(ByVal key As String, ByVal val As String)
-        Dim x As XmlDocument
+        Dim xmlDoc As XmlDocument
         Try
             'Initialize node object
             Dim node As XmlNode
-            x = New XmlDocument
+            xmlDoc = New XmlDocument
             ' With the resolver set to Nothing, no external DTD or entity is fetched while
             ' loading.
-            x.XmlResolver = Nothing
-            x.Load(Application.ExecutablePath & ".config")
-            For Each node In x("configuration")("appSettings")
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.Load(Application.ExecutablePath & ".config")
+            For Each node In xmlDoc("configuration")("appSettings")
                 'loop through all child nodes of appsettings
                 If node.Name = "add" Then
                     'if single key node...
@@ -1292,8 +1292,8 @@ Public Class frmConfigure
                     End If
                 End If
             Next
-            x.Save(Application.ExecutablePath & ".config")
-            x = Nothing
+            xmlDoc.Save(Application.ExecutablePath & ".config")
+            xmlDoc = Nothing
         Catch ex As Exception
             StartupForm.Alert("Error Changing Settings", "Sorry, but your account does not have the proper permissions to turn off" & vbCrLf & "Multiple User Support within Evrevo", "", CAppSettings.NotifyType.Evrevo, "")
         End Try

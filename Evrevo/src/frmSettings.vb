@@ -1,8 +1,5 @@
 Option Explicit On
 
-Imports KLib.CBase
-Imports KLib
-
 
 Partial Public Class frmSettings
     Inherits Carbon.DialogBase
@@ -141,7 +138,7 @@ Partial Public Class frmSettings
     ''' Builds one row per dialog entry. The panel and form then shrink when the rows fit inside the
     ''' panel's designed height.
     ''' </summary>
-    Public Sub New(ByRef s As CSettings, ByRef owner As frmWidget)
+    Public Sub New(ByRef Config As CSettings, ByRef owner As frmWidget)
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
@@ -150,7 +147,7 @@ Partial Public Class frmSettings
         End If
 
         'Add any initialization after the InitializeComponent() call
-        _Settings = s
+        _Settings = Config
         _Owner = owner
 
         HeaderStartColor = "#4897CF"
@@ -198,7 +195,7 @@ Partial Public Class frmSettings
 
         ' Rows are built in document order. Whitespace, comment and duplicate children are dropped
         ' by ValidateEntry.
-        For Each XmlNode As Xml.XmlNode In _SettingS.GetNodeList("widgetroot/widgetdialog", True)
+        For Each XmlNode As Xml.XmlNode In _Settings.GetNodeList("widgetroot/widgetdialog", True)
             If ValidateEntry(XmlNode) Then
                 control = New SettingsControl()
                 control.Setting = New WidgetSetting()
@@ -656,7 +653,7 @@ Partial Public Class frmSettings
         End If
 
         Dim fnt As Font = New Font(_Settings.GetSettingAttribute(sb.ToString, "name"), CInt(lSize))
-        Dim DialogFnt As Font = New Font(fnt, CType(fntStyle, FontStyle))
+        Dim DialogFnt As Font = New Font(fnt, fntStyle)
 
         ' Snapshot for RestoreSetting. Control is a copy passed ByVal, so it is stored back into
         ' _Controls.
@@ -1351,7 +1348,7 @@ Partial Public Class frmSettings
         pnlMain.Focus()
     End Sub
 
-    Private Sub frmPref_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
+    Private Sub frmSettings_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         pnlMain.Focus()
     End Sub
 
