@@ -2,10 +2,9 @@ Imports System.ComponentModel
 Imports System.IO
 
 ''' <summary>
-''' The ButtonListBar control that ssButtonListBar.vb's items, collection and event args belong to
-''' (missing from the sources; written from their calls and frmKapConf's). It shows each item's
-''' icon and caption as a button in a column, ButtonWidth wide, shows hover and pressed, and
-''' selects an item on a click.
+''' The ButtonListBar control that ssButtonListBar.vb's items, collection and event args belong to.
+''' It shows each item's icon and caption as a button in a column, ButtonWidth wide, shows hover
+''' and pressed, and selects an item on a click.
 ''' </summary>
 Public Class ButtonListBar
     Inherits UserControl

@@ -156,7 +156,7 @@ Public Class frmConfigure
         objImage = New Bitmap(Image.FromStream(fs))
         fs.Close()
 
-        ' The debug entry has an empty tag. It is matched by text in ListBox1_SelectedIndexChanged
+        ' The debug entry has an empty tag. It is matched by text in lstPanels_SelectedIndexChanged
         ' like the others.
         lstPanels.Items.Add(New KListItem(Language.listDebugConsole, objImage, String.Empty))
 
@@ -392,7 +392,7 @@ Public Class frmConfigure
     ''' The panel is chosen by the item's text, so each KListItem's Text must equal the matching
     ''' Language.list* string exactly. Each case hides the other five panels before showing its own.
     ''' </summary>
-    Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPanels.SelectedIndexChanged
+    Private Sub lstPanels_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstPanels.SelectedIndexChanged
         Dim txtSelection As String
         txtSelection = DirectCast(lstPanels.SelectedItem, KListItem).Text
         'Invalidate panel button region
