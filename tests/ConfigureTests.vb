@@ -63,7 +63,7 @@ Public Class ConfigureTests
     Public Sub OkWritesEveryNodeAndReopeningShowsIt()
         ' box, its node, the node's value when checked and when not; each box is flipped
         Dim Boxes As String(,) = {{"chkSnap", "widgets/snaptoscreen", "1", "0"}, {"chkGamesMode", "widgets/gamesmode", "1", "0"},
-            {"chkInputClone", "widgets/inputclone", "1", "0"}, {"chkHideBalloon", "donatereminder", "1", "0"},
+            {"chkInputClone", "widgets/inputclone", "1", "0"}, {"chkShowDonateBalloon", "donatereminder", "1", "0"},
             {"chkVirtualDesks", "onalldesks", "1", "0"}, {"chkHideTray", "hidetray", "1", "0"}, {"chkAutoUpdate", "autoupdate", "1", "0"},
             {"chkUpdateBetas", "updatebeta", "1", "0"}, {"chkKapspose", "foreplay/ontop", "0", "1"}, {"radBgImage", "foreplay/bgcolor", "0", "1"},
             {"chkForeplayBg", "foreplay/usebg", "1", "0"}, {"chkKapLogo", "foreplay/uselogo", "1", "0"},

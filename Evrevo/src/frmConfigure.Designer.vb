@@ -25,7 +25,7 @@ Partial Class frmConfigure
         Me.cmdOk = New System.Windows.Forms.Button
         Me.pnlGeneral = New System.Windows.Forms.Panel
         Me.chkGamesMode = New System.Windows.Forms.CheckBox
-        Me.chkHideBalloon = New System.Windows.Forms.CheckBox
+        Me.chkShowDonateBalloon = New System.Windows.Forms.CheckBox
         Me.chkWinStartup = New System.Windows.Forms.CheckBox
         Me.lblLanguage = New System.Windows.Forms.Label
         Me.cmbLanguage = New System.Windows.Forms.ComboBox
@@ -125,7 +125,7 @@ Partial Class frmConfigure
         Me.pnlGeneral.AutoScroll = True
         Me.pnlGeneral.BackColor = System.Drawing.Color.White
         Me.pnlGeneral.Controls.Add(Me.chkGamesMode)
-        Me.pnlGeneral.Controls.Add(Me.chkHideBalloon)
+        Me.pnlGeneral.Controls.Add(Me.chkShowDonateBalloon)
         Me.pnlGeneral.Controls.Add(Me.chkWinStartup)
         Me.pnlGeneral.Controls.Add(Me.lblLanguage)
         Me.pnlGeneral.Controls.Add(Me.cmbLanguage)
@@ -147,15 +147,15 @@ Partial Class frmConfigure
         Me.chkGamesMode.Text = "Games Mode"
         Me.chkGamesMode.TextAlign = System.Drawing.ContentAlignment.TopLeft
         '
-        'chkHideBalloon
+        'chkShowDonateBalloon
         '
-        Me.chkHideBalloon.BackColor = System.Drawing.Color.Transparent
-        Me.chkHideBalloon.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.chkHideBalloon.Location = New System.Drawing.Point(16, 120)
-        Me.chkHideBalloon.Name = "chkHideBalloon"
-        Me.chkHideBalloon.Size = New System.Drawing.Size(232, 16)
-        Me.chkHideBalloon.TabIndex = 23
-        Me.chkHideBalloon.Text = "Show Donation Reminder"
+        Me.chkShowDonateBalloon.BackColor = System.Drawing.Color.Transparent
+        Me.chkShowDonateBalloon.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.chkShowDonateBalloon.Location = New System.Drawing.Point(16, 120)
+        Me.chkShowDonateBalloon.Name = "chkShowDonateBalloon"
+        Me.chkShowDonateBalloon.Size = New System.Drawing.Size(232, 16)
+        Me.chkShowDonateBalloon.TabIndex = 23
+        Me.chkShowDonateBalloon.Text = "Show Donation Reminder"
         '
         'chkWinStartup
         '
@@ -785,7 +785,7 @@ Partial Class frmConfigure
     Friend WithEvents cmdOk As System.Windows.Forms.Button
     Friend WithEvents pnlGeneral As System.Windows.Forms.Panel
     Friend WithEvents chkGamesMode As System.Windows.Forms.CheckBox
-    Friend WithEvents chkHideBalloon As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowDonateBalloon As System.Windows.Forms.CheckBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents chkWinStartup As System.Windows.Forms.CheckBox
     Friend WithEvents Label8 As System.Windows.Forms.Label

@@ -201,9 +201,9 @@ Public Class frmConfigure
         'Set snaptoscreen distance
         txtSnap.Text = Settings.SnapToScreenDistance
         If Settings.ShowDonateBalloon Then
-            chkHideBalloon.Checked = True
+            chkShowDonateBalloon.Checked = True
         Else
-            chkHideBalloon.Checked = False
+            chkShowDonateBalloon.Checked = False
         End If
 
         If Settings.InputCloneName Then
@@ -1112,7 +1112,7 @@ Public Class frmConfigure
         End If
 
         ' Checked means the reminder is shown, which is how the box is labelled.
-        If chkHideBalloon.Checked = False Then
+        If chkShowDonateBalloon.Checked = False Then
             AppSettings.SetNodeValue("evrevo/global/donatereminder", "0")
             Settings.ShowDonateBalloon = False
         Else
